@@ -1,0 +1,46 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class Out5441
+    Inherits Pinout.DigitalPort
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container
+        Me.ttInfo = New System.Windows.Forms.ToolTip(Me.components)
+        Me.SuspendLayout()
+        '
+        'ttInfo
+        '
+        Me.ttInfo.AutoPopDelay = 30000
+        Me.ttInfo.InitialDelay = 1
+        Me.ttInfo.ReshowDelay = 100
+        '
+        'Out5441
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.Name = "Out5441"
+        Me.Size = New System.Drawing.Size(436, 442)
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents ttInfo As System.Windows.Forms.ToolTip
+
+End Class
