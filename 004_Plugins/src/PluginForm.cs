@@ -193,8 +193,7 @@ namespace Plugins
 
 
         /// <summary>
-        /// Each call advances by the bar's Step, which keeps the default of 10 because the designer
-        /// does not set it.
+        /// Each call advances by the bar's Step of 1.
         /// </summary>
         public void StepProgress()
         {
@@ -376,6 +375,7 @@ namespace Plugins
             this.pbarProgress.Location = new System.Drawing.Point(12, 166);
             this.pbarProgress.Name = "pbarProgress";
             this.pbarProgress.Size = new System.Drawing.Size(280, 23);
+            this.pbarProgress.Step = 1;
             this.pbarProgress.TabIndex = 10;
             // 
             // cbSetMinimumPower

@@ -1,0 +1,50 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Threading;
+using System.Windows.Forms;
+using Host;
+
+namespace CsTests
+{
+    /// <summary>The host stand-in as Host.exe starts it, with its output kept for the test.</summary>
+    public sealed class HostRun : IDisposable
+    {
+        public readonly PluginHost Host;
+        readonly StringWriter log = new StringWriter();
+
+        public HostRun(string profile, bool freshProfile = true)
+        {
+            string file = Path.Combine(Application.StartupPath, "Profiles", profile + ".pro");
+            if (freshProfile && File.Exists(file)) File.Delete(file);
+            Host = new PluginHost(Path.Combine(Application.StartupPath, "Plugins"), profile, log);
+        }
+
+        public string Output { get { lock (log) return log.ToString(); } }
+
+        public static void WaitFor(Func<bool> condition, int ms = 5000)
+        {
+            for (int t = 0; t < ms && !condition(); t += 20) Thread.Sleep(20);
+            if (!condition()) throw new TimeoutException("condition not met in " + ms + " ms");
+        }
+
+        public void WaitOutput(string text) { WaitFor(() => Output.Contains(text)); }
+
+        public T OnUI<T>(Func<T> f)
+        {
+            T r = default(T);
+            Host.OnUI(() => r = f());
+            return r;
+        }
+
+        /// <summary>The open form whose title starts with the text, read on the UI thread.</summary>
+        public Form FindForm(string title)
+        {
+            return OnUI(() => Application.OpenForms.Cast<Form>().FirstOrDefault(f => !f.IsDisposed && f.Text.StartsWith(title)));
+        }
+
+        public Control Find(Form f, string name) { return OnUI(() => f.Controls.Find(name, true).FirstOrDefault()); }
+
+        public void Dispose() { Host.Quit(); }
+    }
+}
