@@ -43,6 +43,16 @@ namespace CsTests
             return OnUI(() => Application.OpenForms.Cast<Form>().FirstOrDefault(f => !f.IsDisposed && f.Text.StartsWith(title)));
         }
 
+        public Form WaitForm(string title)
+        {
+            Form f = null;
+            WaitFor(() => (f = FindForm(title)) != null && f.IsHandleCreated && f.Visible);
+            return f;
+        }
+
+        /// <summary>Runs a call on the thread of the form (or control) it reads.</summary>
+        public static T On<T>(Control c, Func<T> f) { return (T)c.Invoke(f); }
+
         public Control Find(Form f, string name) { return OnUI(() => f.Controls.Find(name, true).FirstOrDefault()); }
 
         public void Dispose() { Host.Quit(); }
