@@ -90,15 +90,11 @@ namespace Plugins
         public override void WriteLine()
         {
             var eh = WriteLineEvent; if (eh != null) { eh(this, new ConsoleWriterEventArgs("")); };
-
-            base.WriteLine("");
         }
 
         public override void WriteLine(string value)
         {
             var eh = WriteLineEvent; if (eh != null) { eh(this, new ConsoleWriterEventArgs(value)); };
-
-            base.WriteLine(value);
         }
     }
 }

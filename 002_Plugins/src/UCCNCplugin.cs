@@ -517,7 +517,7 @@ namespace Plugins
         {
             if (!PluginEnabled) return;
 
-            if (consoleForm != null) consoleForm.Close();
+            if (consoleForm != null) consoleForm.Closeform();
         }
         private void FirstLoop()
         {

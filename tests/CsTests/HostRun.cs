@@ -1,6 +1,7 @@
 using System;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Threading;
 using System.Windows.Forms;
 using Host;
@@ -12,6 +13,7 @@ namespace CsTests
     {
         public readonly PluginHost Host;
         readonly StringWriter log = new StringWriter();
+        readonly TextWriter console = Console.Out;
 
         public HostRun(string profile, bool freshProfile = true)
         {
@@ -53,8 +55,20 @@ namespace CsTests
         /// <summary>Runs a call on the thread of the form (or control) it reads.</summary>
         public static T On<T>(Control c, Func<T> f) { return (T)c.Invoke(f); }
 
+        /// <summary>A field of the plug-in object that the host loaded from the file.</summary>
+        public object PluginField(string file, string field)
+        {
+            object plugin = ((Plugininterface.Entry)Host.Find(file).Entry).Plugproperties.plugininstance;
+            return plugin.GetType().GetField(field, BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic).GetValue(plugin);
+        }
+
         public Control Find(Form f, string name) { return OnUI(() => f.Controls.Find(name, true).FirstOrDefault()); }
 
-        public void Dispose() { Host.Quit(); }
+        /// <summary>Ends the host; the Console plug-in's writer is taken off the process's Console.</summary>
+        public void Dispose()
+        {
+            Host.Quit();
+            Console.SetOut(console);
+        }
     }
 }

@@ -1,6 +1,7 @@
 namespace Plugins
 {
     using System;
+    using System.Collections.Generic;
     using System.ComponentModel;
     using System.Diagnostics;
     using System.Drawing;
@@ -8,7 +9,7 @@ namespace Plugins
     using System.Windows.Forms;
     using Plugininterface;
 
-    public class PluginForm : Form
+    public class ConsoleForm : Form
     {
         private UCCNCplugin Pluginmain;
         private IContainer components = null;
@@ -25,7 +26,7 @@ namespace Plugins
         private bool mustclose = false;
         private CheckBox Topmost_checkbox;
 
-        public PluginForm(UCCNCplugin Pluginmain)
+        public ConsoleForm(UCCNCplugin Pluginmain)
         {
             this.UC = Pluginmain.UC;
             this.Pluginmain = Pluginmain;
@@ -48,7 +49,7 @@ namespace Plugins
                 Thread.Sleep(10);
             }
             // Must be set before Close so the form can tell a real close from the user closing the
-            // window. FormClosing, as shown, still cancels either way.
+            // window.
             this.mustclose = true;
             this.Close();
         }
@@ -114,7 +115,7 @@ namespace Plugins
         private void InitializeComponent()
         {
             this.components = new Container();
-            ComponentResourceManager manager = new ComponentResourceManager(typeof(PluginForm));
+            ComponentResourceManager manager = new ComponentResourceManager(typeof(ConsoleForm));
             this.ConsoleBox = new ListBox();
             this.Topmost_checkbox = new CheckBox();
             this.Clearbutton = new Button();
@@ -206,7 +207,8 @@ namespace Plugins
         {
             // Closing by the user only hides the window, so the form and its writer stay alive and
             // can be shown again. Jog is re-enabled here because the timer stops running once the
-            // window is hidden.
+            // window is hidden. Closeform sets mustclose, and then the form really closes.
+            if (this.mustclose) return;
             base.Hide();
             this.UC.Disablejog(false);
             e.Cancel = true;
@@ -214,6 +216,8 @@ namespace Plugins
 
         private void PluginForm_Load(object sender, EventArgs e)
         {
+            if (this.loaded) return;
+            this.loaded = true;
             // Turns off the cross-thread check for every control in the process, not only this
             // form. This lets the writer add items from other threads.
             Control.CheckForIllegalCrossThreadCalls = false;
@@ -223,7 +227,7 @@ namespace Plugins
             // Writing starts before the saved settings are read and before the Clear below.
             // Anything written in between is therefore wiped, and the banner lines become the
             // first items.
-            this.ConsoleWrite.StartWritting(this);
+            this.ConsoleWrite.Start(this);
             this.ConsoleBox.Location = new Point(0, 0);
             // The list box is sized to fill the client area, minus one button height and a 3 px
             // margin for the bottom row of controls.
@@ -236,6 +240,72 @@ namespace Plugins
             this.ConsoleBox.Items.Add("The Console can be used for macros and plugins debugging.");
             this.ConsoleBox.Items.Add("It shows strings written using the Console.Write and Console.Writeline commands.");
             this.ConsoleBox.Items.Add("-----------------------------------------------------------------------------------------------------------------------------------");
+        }
+
+        private bool loaded = false;
+        private bool lineopen = false;
+
+        /// <summary>
+        /// Set before Show(). When false the form loads, so the output is captured, but stays hidden.
+        /// </summary>
+        public bool ShowConsole { get; set; } = true;
+
+        public bool AdvancedMode { get; set; }
+
+        public bool ShowMacroErrorMessages
+        {
+            get { return this.Macrocompileerrors.Checked; }
+        }
+
+        public List<string> AllConsoleLines
+        {
+            get
+            {
+                if (base.InvokeRequired) return (List<string>)base.Invoke(new Func<List<string>>(() => this.AllConsoleLines));
+                List<string> lines = new List<string>();
+                foreach (object item in this.ConsoleBox.Items) lines.Add(item.ToString());
+                return lines;
+            }
+        }
+
+        protected override void SetVisibleCore(bool value)
+        {
+            if (value && !this.ShowConsole)
+            {
+                if (!base.IsHandleCreated) base.CreateHandle();
+                this.PluginForm_Load(this, EventArgs.Empty);
+                value = false;
+            }
+            base.SetVisibleCore(value);
+        }
+
+        /// <summary>Appends to the open last line, from any thread.</summary>
+        public void Write(string text)
+        {
+            if (base.IsDisposed) return;
+            if (base.InvokeRequired)
+            {
+                base.BeginInvoke(new Action<string>(this.Write), text);
+                return;
+            }
+            if (this.lineopen && this.ConsoleBox.Items.Count > 0)
+                this.ConsoleBox.Items[this.ConsoleBox.Items.Count - 1] += text;
+            else
+                this.ConsoleBox.Items.Add(text);
+            this.lineopen = true;
+        }
+
+        /// <summary>Ends the open last line with the text, from any thread.</summary>
+        public void WriteLine(string text)
+        {
+            if (base.IsDisposed) return;
+            if (base.InvokeRequired)
+            {
+                base.BeginInvoke(new Action<string>(this.WriteLine), text);
+                return;
+            }
+            this.Write(text);
+            this.lineopen = false;
         }
 
         private void PluginForm_Resize(object sender, EventArgs e)
