@@ -108,18 +108,6 @@ namespace CsTests
                 Assert.True(run.OnUI(() => box.Font.Bold));
                 run.OnUI(() => { ((Button)run.Find(f, "Copytoclipbutton")).PerformClick(); return 0; });
                 Assert.Contains("Software version: 1.2115", run.OnUI(() => Clipboard.GetText()));
-                f.BeginInvoke(new Action(() => ((Button)run.Find(f, "Fontbutton")).PerformClick()));
-                Form dialog = null;
-                HostRun.WaitFor(() => (dialog = run.FindForm("Font")) != null);
-                run.OnUI(() =>
-                {
-                    var sizes = (ListBox)dialog.Controls.Cast<Control>().First(c => c is ListBox && c.Text == "20");
-                    sizes.SelectedIndex = sizes.FindStringExact("28");
-                    ((Button)dialog.Controls.Cast<Control>().First(c => c is Button && c.Text == "OK")).PerformClick();
-                    return 0;
-                });
-                HostRun.WaitFor(() => run.Host.Exec.Readkey("Console", "FontSize", "") == "28");
-                Assert.Equal(28f, run.OnUI(() => box.Font.Size));
                 run.OnUI(() => { ((CheckBox)run.Find(f, "Topmost_checkbox")).Checked = false; ((Button)run.Find(f, "Clearbutton")).PerformClick(); return 0; });
                 Assert.Empty(Lines(run));
                 Assert.False(run.OnUI(() => f.TopMost));

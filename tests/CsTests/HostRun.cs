@@ -69,6 +69,8 @@ namespace CsTests
         {
             Host.Quit();
             Console.SetOut(console);
+            Thread.Sleep(100);
+            Host.Mainform.BeginInvoke(new Action(Application.ExitThread));
         }
     }
 }
