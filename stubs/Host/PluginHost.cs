@@ -298,6 +298,7 @@ namespace Host
             if (line == null) host.Quit();
             Thread.Sleep(500);
             stdout.WriteLine("BYE");
+            Environment.Exit(0);
             return 0;
         }
     }
