@@ -344,9 +344,8 @@ Friend Class Signals
             ' Only for debug lines. It is not a stored date.
             Dim Timestamp As String = DateTime.Now.ToString("HH:mm:ss.fff")
 
-            'Reset all strings (to ensure they are cleared when no faults appear)
-            _ActionStr = ""
-            _ActionSignalsStr = ""
+            'Reset the live list (to ensure it is cleared when no faults appear); the action strings
+            'stay until the next action, so the message window can show them
             _AllSignalsStr = ""
 
             ' NewDataReset is true only on the tick where ResetOff turns on. The first tick also

@@ -219,7 +219,7 @@ namespace UCCNC
         public void Callbutton(int n)
         {
             Print("CALLBUTTON: " + n);
-            host.PressButton(n, false);
+            host.CallButton(n);
         }
         public bool GetLED(int n) { return n >= 0 && n < LEDstates.Length && LEDstates[n]; }
         public void SetLED(bool state, int n) { if (n >= 0 && n < LEDstates.Length) LEDstates[n] = state; }

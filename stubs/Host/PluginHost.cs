@@ -167,8 +167,14 @@ namespace Host
 
         void OnUIAsync(Action a) { Mainform.BeginInvoke(a); }
 
-        /// <summary>A press of host button n: the host's own effect for the codes it knows, then every plug-in's Buttonpress_event.</summary>
+        /// <summary>A press of host button n: every plug-in's Buttonpress_event.</summary>
         public void PressButton(int n, bool onscreen)
+        {
+            foreach (Plugin p in Plugins) Call(p, "Buttonpress_event", n, onscreen);
+        }
+
+        /// <summary>Callbutton: the host's own effect for the codes it knows, then every plug-in's Buttonpress_event.</summary>
+        public void CallButton(int n)
         {
             switch (n)
             {
@@ -177,7 +183,7 @@ namespace Host
                 case 144: SetReset(!Exec.GetLED(25)); break;
                 case 130: StopPressed(); break;
             }
-            foreach (Plugin p in Plugins) Call(p, "Buttonpress_event", n, onscreen);
+            PressButton(n, false);
         }
 
         public void SetReset(bool on)
