@@ -106,14 +106,14 @@ Friend Class AlphaForm
 
         ' The saved offset is relative to the main window, so the keyboard follows it. A position
         ' off that screen leaves the designer's CenterScreen placement.
-        Dim newloc As Point = New Point(UCWPos.X + My.Settings.AlphaWindowPos.X, UCWPos.Y + My.Settings.AlphaWindowPos.Y)
+        Dim newloc As Point = New Point(UCWPos.X + Settings.AlphaWindowPos.X, UCWPos.Y + Settings.AlphaWindowPos.Y)
         If screenbounds.Contains(newloc) Then Me.Location = newloc
 
         ' Kezdeti beallitasok --------
-        CurrentKBLayout = My.Settings.KBLayout
-        CapsLock = My.Settings.CapsLock
-        UltraLarge = My.Settings.Ultralarge
-        Transparent = My.Settings.Transparent
+        CurrentKBLayout = Settings.KBLayout
+        CapsLock = Settings.CapsLock
+        UltraLarge = Settings.Ultralarge
+        Transparent = Settings.Transparent
         If Transparent Then Me.Opacity = 0.75 Else Me.Opacity = 1
 
         ' Billentyu gombok felrakasa -----
@@ -200,11 +200,11 @@ Friend Class AlphaForm
             ' the main window's screen.
             If screenbounds.Contains(Me.Location) Then
                 Dim newloc As Point = New Point(Me.Location.X - UCWPos.X, Me.Location.Y - UCWPos.Y)
-                My.Settings.AlphaWindowPos = newloc
+                Settings.AlphaWindowPos = newloc
             End If
             ' Layout 9 is never stored. Its origin layout is saved instead, and nothing is saved
             ' if no origin was recorded.
-            If CurrentKBLayout <> 9 Then My.Settings.KBLayout = CurrentKBLayout Else If LastKBLayout <> -1 Then My.Settings.KBLayout = LastKBLayout
+            If CurrentKBLayout <> 9 Then Settings.KBLayout = CurrentKBLayout Else If LastKBLayout <> -1 Then Settings.KBLayout = LastKBLayout
         End If
     End Sub
 
@@ -228,11 +228,11 @@ Friend Class AlphaForm
     ''' </summary>
     Private Sub SaveAndClose()
         Dim AddToPrevList As Boolean = True
-        For Each item As String In My.Settings.PrevList
+        For Each item As String In Settings.PrevList
             If item.Trim = tbInput.Text.Trim Then AddToPrevList = False
         Next
         If tbInput.Text.Trim = "" Then AddToPrevList = False
-        If AddToPrevList And PrevEnabled Then My.Settings.PrevList.Add(tbInput.Text.Trim)
+        If AddToPrevList And PrevEnabled Then Settings.PrevList.Add(tbInput.Text.Trim)
         FinishedOK = True
         Me.Close()
     End Sub
@@ -316,7 +316,7 @@ Friend Class AlphaForm
                 If LtrMode > 0 Then
                     If LtrMode = 3 Then
                         CapsLock = Not CapsLock
-                        My.Settings.CapsLock = CapsLock
+                        Settings.CapsLock = CapsLock
                     End If
                     LtrMode = 0
                     UpdateAllButtons()
@@ -347,22 +347,22 @@ Friend Class AlphaForm
                             ShowLayout()
                         Case 38 ' CapsLock
                             CapsLock = Not CapsLock
-                            My.Settings.CapsLock = CapsLock
+                            Settings.CapsLock = CapsLock
                             UpdateAllButtons()
                         Case 39 ' Transparens
                             Transparent = Not Transparent
                             If Transparent Then Me.Opacity = 0.75 Else Me.Opacity = 1
-                            My.Settings.Transparent = Transparent
+                            Settings.Transparent = Transparent
                         Case 40 ' Ultra large
                             UltraLarge = Not UltraLarge
-                            My.Settings.Ultralarge = UltraLarge
+                            Settings.Ultralarge = UltraLarge
                         Case 41 ' Click
-                            My.Settings.Click = Not My.Settings.Click
+                            Settings.Click = Not Settings.Click
                             PluginMain.ButtonClick()
                         Case 52 ' CLR All
                             tbInput.Text = ""
                         Case 53 ' Clear Prev list
-                            My.Settings.PrevList.Clear()
+                            Settings.PrevList.Clear()
                         Case 54 ' Blank
                         Case 55 ' Blank
                         Case 56 ' Blank
@@ -383,7 +383,7 @@ Friend Class AlphaForm
                         Case 11 ' Prev
                             Dim prevform As SelectPrev = New SelectPrev()
                             prevform.MainForm = Me
-                            For Each prevstr As String In My.Settings.PrevList
+                            For Each prevstr As String In Settings.PrevList
                                 prevform.lbPrevList.Items.Add(prevstr)
                             Next
                             prevform.ShowDialog()
@@ -409,11 +409,11 @@ Friend Class AlphaForm
                         Case 56 ' ABC / abc
                             If Not ExtFn Then LtrModeBtnHandler()
                         Case Else
-                            InsertString(Buttons(BtnCol, BtnRow).Text)
+                            InsertString(Buttons(BtnCol, BtnRow).Text.Replace("&&", "&"))
                             If LtrMode > 0 Then
                                 If LtrMode = 3 Then
                                     CapsLock = Not CapsLock
-                                    My.Settings.CapsLock = CapsLock
+                                    Settings.CapsLock = CapsLock
                                 End If
                                 LtrMode = 0
                                 UpdateAllButtons()
@@ -577,7 +577,7 @@ Friend Class AlphaForm
             Buttons(10, 2).Checked = CapsLock
             Buttons(11, 2).Checked = Transparent
             Buttons(12, 2).Checked = UltraLarge
-            Buttons(13, 2).Checked = My.Settings.Click
+            Buttons(13, 2).Checked = Settings.Click
         Else
             If PrevEnabled Then
                 KLayout(0) = "Set,Prev ▼,ESC,◄"
@@ -673,7 +673,7 @@ Friend Class AlphaForm
     ''' </summary>
     Friend Sub ResizeForm(ByRef myForm As Form, ByVal multi As Double)
         ' Athelyezi a kontrollokat es modositja a meretet es fontot
-        myForm.ClientSize = New System.Drawing.Size(Me.ClientSize.Width * multi, Me.ClientSize.Height * multi)
+        myForm.ClientSize = New System.Drawing.Size(myForm.ClientSize.Width * multi, myForm.ClientSize.Height * multi)
         For Each ctrl As Control In myForm.Controls
             ctrl.Location = New System.Drawing.Size(ctrl.Location.X * multi, ctrl.Location.Y * multi)
             ctrl.Size = New System.Drawing.Size(ctrl.Size.Width * multi, ctrl.Size.Height * multi)

@@ -291,6 +291,8 @@ Partial Class CalcForm
 
         MemoryStr = Settings.Memory
 
+        ' The caller's text is evaluated again now that the functions and the memory are known.
+        hivkif(tbInput.Text)
         Memories()
 
     End Sub
@@ -615,6 +617,7 @@ Partial Class CalcForm
 
         If MyFunctions.IsDisposed Then
             MyFunctions = New Functions
+            MyFunctions.MainForm = Me
         End If
 
         ' FnString is cleared before the dialog opens, so closing the Functions form without a

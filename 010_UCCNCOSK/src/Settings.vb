@@ -145,6 +145,41 @@ Module Settings
         MyIni.Write("OSK", "KBLayout", _KBLayout)
         MyIni.Write("OSK", "Memory", _Memory)
     End Sub
+    ''' <summary>
+    ''' Reads back everything Save writes, from the plug-in's ini file in the Plugins folder. Values
+    ''' that cannot be used fall back to ones that can.
+    ''' </summary>
+    Public Sub Load()
+        MyIni = New IniReader(System.Windows.Forms.Application.StartupPath & "\Plugins\UCCNCOSK.ini")
+        _MainWindowPos = ReadPoint("MainWindowPos")
+        _FuncWindowPos = ReadPoint("FuncWindowPos")
+        _SaveLoadWindowPos = ReadPoint("SaveLoadWindowPos")
+        _AlphaWindowPos = ReadPoint("AlphaWindowPos")
+        _CapsLock = ReadBool("CapsLock")
+        _UltraLarge = ReadBool("UltraLarge")
+        _Transparent = ReadBool("Transparent")
+        _Click = ReadBool("Click")
+        Dim tone() As String = MyIni.ReadString("OSK", "ClickTone", "1000,20").Split(","c)
+        If tone.Length <> 2 OrElse Not Integer.TryParse(tone(0), _ClickTone) OrElse _ClickTone < 37 OrElse _ClickTone > 32767 Then _ClickTone = 1000
+        If tone.Length <> 2 OrElse Not Integer.TryParse(tone(1), _ClickLength) OrElse _ClickLength < 1 Then _ClickLength = 20
+        If Not Integer.TryParse(MyIni.ReadString("OSK", "KBLayout", "0"), _KBLayout) OrElse _KBLayout < 0 OrElse _KBLayout > 2 Then _KBLayout = 0
+        _Memory = MyIni.ReadString("OSK", "Memory", "")
+        PrevList = New List(Of String)
+    End Sub
+
+    Private Function ReadPoint(ByVal key As String) As System.Drawing.Point
+        Dim xy() As String = MyIni.ReadString("OSK", key, "0,0").Split(","c)
+        Dim x, y As Integer
+        If xy.Length = 2 AndAlso Integer.TryParse(xy(0), x) AndAlso Integer.TryParse(xy(1), y) Then Return New System.Drawing.Point(x, y)
+        Return New System.Drawing.Point(0, 0)
+    End Function
+
+    Private Function ReadBool(ByVal key As String) As Boolean
+        Dim b As Boolean
+        Boolean.TryParse(MyIni.ReadString("OSK", key, "False"), b)
+        Return b
+    End Function
+
     Public Function GetExpression(ByVal value As Integer) As String
         ' The slot number is 1-based but the key is 0-based: slot 1 reads "Expression0". A missing
         ' key gives "".

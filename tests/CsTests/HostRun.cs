@@ -42,7 +42,17 @@ namespace CsTests
         /// <summary>The open form whose title starts with the text, read on the UI thread.</summary>
         public Form FindForm(string title)
         {
-            return OnUI(() => Application.OpenForms.Cast<Form>().FirstOrDefault(f => !f.IsDisposed && f.Text.StartsWith(title)));
+            return OpenForms().FirstOrDefault(f => !f.IsDisposed && f.Text.StartsWith(title));
+        }
+
+        /// <summary>The open forms of every thread; taken again when another thread opens one meanwhile.</summary>
+        public Form[] OpenForms()
+        {
+            for (int i = 0; ; i++)
+            {
+                try { return OnUI(() => Application.OpenForms.Cast<Form>().ToArray()); }
+                catch (InvalidOperationException) when (i < 20) { Thread.Sleep(10); }
+            }
         }
 
         public Form WaitForm(string title)
@@ -60,6 +70,14 @@ namespace CsTests
         {
             object plugin = ((Plugininterface.Entry)Host.Find(file).Entry).Plugproperties.plugininstance;
             return plugin.GetType().GetField(field, BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic).GetValue(plugin);
+        }
+
+        /// <summary>A shared field of a type (a VB module) in the plug-in's assembly.</summary>
+        public object PluginModule(string file, string type, string field)
+        {
+            Assembly plugin = ((Plugininterface.Entry)Host.Find(file).Entry).Plugproperties.plugintype.Assembly;
+            Type t = plugin.GetTypes().First(x => x.Name == type);
+            return t.GetField(field, BindingFlags.Static | BindingFlags.Public | BindingFlags.NonPublic).GetValue(null);
         }
 
         public Control Find(Form f, string name) { return OnUI(() => f.Controls.Find(name, true).FirstOrDefault()); }

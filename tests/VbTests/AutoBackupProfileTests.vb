@@ -12,7 +12,7 @@ Public Class AutoBackupProfileTests
   Private Shared Sub CloseMessageBox(run As HostRun)
     Dim box As Form = Nothing
     HostRun.WaitFor(Function()
-                      box = run.OnUI(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType.Name.Contains("MessageBox")))
+                      box = run.OpenForms().FirstOrDefault(Function(f) f.GetType.Name.Contains("MessageBox"))
                       Return box IsNot Nothing
                     End Function)
     box.Invoke(Sub() box.Controls.OfType(Of Button).First.PerformClick())

@@ -14,7 +14,7 @@ Public Class FaultSignalsTests
   Private Shared Function MessageWindow(run As HostRun) As Form
     Dim f As Form = Nothing
     HostRun.WaitFor(Function()
-                      f = run.OnUI(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Text = "Fault Signals"))
+                      f = run.OpenForms().FirstOrDefault(Function(x) x.Text = "Fault Signals")
                       Return f IsNot Nothing
                     End Function)
     Return f
@@ -22,7 +22,7 @@ Public Class FaultSignalsTests
 
   Private Shared Sub CloseMessageWindow(run As HostRun, w As Form)
     run.Host.Command("button 782")
-    HostRun.WaitFor(Function() run.OnUI(Function() Not Application.OpenForms.Cast(Of Form).Contains(w)))
+    HostRun.WaitFor(Function() Not run.OpenForms().Contains(w))
   End Sub
 
   Private Shared Function Count(text As String, part As String) As Integer
@@ -52,7 +52,7 @@ Public Class FaultSignalsTests
       Assert.DoesNotContain("CALLBUTTON: 130", run.Output)
       run.Host.Command("led 54 1")
       run.WaitOutput("CALLBUTTON: 130")
-      Assert.False(run.Host.Exec.GetLED(54))
+      HostRun.WaitFor(Function() Not run.Host.Exec.GetLED(54))
       CloseMessageWindow(run, MessageWindow(run))
     End Using
   End Sub
