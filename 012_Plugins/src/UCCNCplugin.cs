@@ -509,8 +509,8 @@ namespace Plugins
             tmp = LCD.F5Macro.ToString();
             UC.Writekey("UCR201", "F5Macro", tmp);
 
-            tmp = LCD.F5Macro.ToString();
-            UC.Writekey("UCR201", "F5Macro", tmp);
+            tmp = LCD.SafetyButtonLED.ToString();
+            UC.Writekey("UCR201", "SafetyButtonLED", tmp);
 
             /* MPG mode status */
             MPGmodeLoad = myform.MPGmode;
