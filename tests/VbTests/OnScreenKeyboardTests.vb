@@ -193,6 +193,113 @@ Public Class OnScreenKeyboardTests
     End Using
   End Sub
 
+
+  ''' <summary>Clicks a button of a form that opens a modal one, without waiting for it, and returns the new form.</summary>
+  Private Shared Function OpenFrom(run As HostRun, f As Form, button As String, name As String) As Form
+    f.BeginInvoke(New Action(Sub() DirectCast(f.Controls.Find(button, True)(0), Button).PerformClick()))
+    Dim opened As Form = Nothing
+    HostRun.WaitFor(Function()
+                      opened = run.OpenForms().FirstOrDefault(Function(x) x.Name = name AndAlso x.Visible)
+                      Return opened IsNot Nothing
+                    End Function)
+    Threading.Thread.Sleep(100)
+    Return opened
+  End Function
+
+  Private Shared Sub PressKeyAsync(f As Form, tag As Integer)
+    f.BeginInvoke(New Action(Sub() f.Controls.OfType(Of Button).First(Function(b) TypeOf b.Tag Is Integer AndAlso CInt(b.Tag) = tag).PerformClick()))
+  End Sub
+
+  Private Shared Function Input(f As Form) As String
+    Return HostRun.On(f, Function() f.Controls.Find("tbInput", True)(0).Text)
+  End Function
+
+  <Fact>
+  Public Sub TheFunctionsFormInsertsATokenAndSaveLoadKeepsExpressions()
+    Using run = Start("osk-functions")
+      Dim answer = Ask(run, "calc")
+      Dim f As Form = Open(run, Calc)
+      Dim fn As Form = OpenFrom(run, f, "btnFn", "Functions")
+      Press(fn, "BtnFabs")
+      HostRun.WaitFor(Function() Input(f).ToUpper = "ABS[")
+      Typed(f, "2+2")
+      fn = OpenFrom(run, f, "btnFn", "Functions")
+      Dim sl As Form = OpenFrom(run, fn, "btnSave", "SaveLoad")
+      Press(sl, "btnM01")
+      Closed(run, sl)
+      Dim ini As New IniReader(Path.Combine(Application.StartupPath, "Plugins", "UCCNCOSK.ini"))
+      Assert.Equal("2+2", ini.ReadString("SavedExpressions", "Expression0"))
+      Typed(f, "")
+      sl = OpenFrom(run, fn, "btnLoad", "SaveLoad")
+      Press(sl, "btnM01")
+      Closed(run, sl)
+      Assert.Equal("2+2", Input(f))
+      sl = OpenFrom(run, fn, "btnClr", "SaveLoad")
+      sl.BeginInvoke(New Action(Sub() DirectCast(sl.Controls.Find("btnM01", True)(0), Button).PerformClick()))
+      Dim box As Form = Nothing
+      HostRun.WaitFor(Function()
+                        box = run.OpenForms().FirstOrDefault(Function(x) x.GetType.Name.Contains("MessageBox"))
+                        Return box IsNot Nothing
+                      End Function)
+      box.Invoke(Sub() box.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Yes").PerformClick())
+      HostRun.WaitFor(Function() ini.ReadString("SavedExpressions", "Expression0", "x") = "")
+      Threading.Thread.Sleep(200)
+      If run.OpenForms().Contains(sl) Then Press(sl, "btnESC")
+      Closed(run, sl)
+      Press(fn, "btnESC")
+      Closed(run, fn)
+      Press(f, "btnESC")
+      Assert.True(answer.Wait(5000))
+    End Using
+  End Sub
+
+  <Fact>
+  Public Sub TheKeyboardTypesSwitchesLayoutAndCapsKeepsThePrevListAndInsertsACalculation()
+    Using run = Start("osk-keyboard")
+      run.Host.Command("click 301")
+      Dim f As Form = Open(run, Keyboard)
+      Typed(f, "")
+      PressKey(f, 14)
+      Assert.Equal("q", Input(f))
+      PressKey(f, 10)
+      PressKey(f, 26)
+      HostRun.WaitFor(Function() HostRun.On(f, Function() f.Controls.OfType(Of Button).First(Function(b) TypeOf b.Tag Is Integer AndAlso CInt(b.Tag) = 14).Text) = "a")
+      PressKey(f, 10)
+      PressKey(f, 38)
+      PressKey(f, 14)
+      Assert.Equal("qA", Input(f))
+      PressKey(f, 10)
+      PressKeyAsync(f, 13)
+      Dim calcForm As Form = Open(run, Calc)
+      Typed(calcForm, "6*7")
+      Press(calcForm, "btnNEnt")
+      Closed(run, calcForm)
+      HostRun.WaitFor(Function() Input(f).EndsWith("42"))
+      Typed(f, "qA42")
+      PressKey(f, 55)
+      Closed(run, f)
+      HostRun.WaitFor(Function() run.Host.Mainform.AS3.Getfield(301) = "qA42")
+      run.Host.Command("click 301")
+      f = Open(run, Keyboard)
+      Typed(f, "")
+      PressKeyAsync(f, 11)
+      Dim prev As Form = Nothing
+      HostRun.WaitFor(Function()
+                        prev = run.OpenForms().FirstOrDefault(Function(x) x.Name = "SelectPrev" AndAlso x.Visible)
+                        Return prev IsNot Nothing
+                      End Function)
+      HostRun.On(prev, Function()
+                         Dim list = DirectCast(prev.Controls.Find("lbPrevList", True)(0), ListBox)
+                         list.SelectedItem = "qA42"
+                         DirectCast(prev.Controls.Find("btnOK", True)(0), Button).PerformClick()
+                         Return 0
+                       End Function)
+      HostRun.WaitFor(Function() Input(f) = "qA42")
+      PressKey(f, 12)
+      Closed(run, f)
+    End Using
+  End Sub
+
   <Fact>
   Public Sub cEvalRules()
     Dim e As New cEval(New Double() {0, 7})
