@@ -1030,6 +1030,67 @@ Partial Friend Class PluginForm
         End If
     End Sub
 
+    ''' <summary>
+    ''' The host's pin functions: section, key prefix (the keys are prefix + "port", "pin" and
+    ''' "activelow"), the text shown on the pin and its direction. The host's own key names are kept
+    ''' here only; the README names this table.
+    ''' </summary>
+    Private Shared ReadOnly PinFunctions(,) As String = {
+        {"IOsetup", "Xlimitminus", "X Limit -", "I"}, {"IOsetup", "Ylimitminus", "Y Limit -", "I"}, {"IOsetup", "Zlimitminus", "Z Limit -", "I"},
+        {"IOsetup", "Alimitminus", "A Limit -", "I"}, {"IOsetup", "Blimitminus", "B Limit -", "I"}, {"IOsetup", "Climitminus", "C Limit -", "I"},
+        {"IOsetup", "Xlimitplus", "X Limit +", "I"}, {"IOsetup", "Ylimitplus", "Y Limit +", "I"}, {"IOsetup", "Zlimitplus", "Z Limit +", "I"},
+        {"IOsetup", "Alimitplus", "A Limit +", "I"}, {"IOsetup", "Blimitplus", "B Limit +", "I"}, {"IOsetup", "Climitplus", "C Limit +", "I"},
+        {"IOsetup", "Xhome", "X Home", "I"}, {"IOsetup", "Yhome", "Y Home", "I"}, {"IOsetup", "Zhome", "Z Home", "I"},
+        {"IOsetup", "Ahome", "A Home", "I"}, {"IOsetup", "Bhome", "B Home", "I"}, {"IOsetup", "Chome", "C Home", "I"},
+        {"IOsetup", "Estop", "E-Stop", "I"}, {"IOsetup", "Probe", "Probe", "I"}, {"IOsetup", "Index", "Index", "I"},
+        {"IOsetup", "THCon", "THC on", "I"}, {"IOsetup", "THCup", "THC up", "I"}, {"IOsetup", "THCdown", "THC down", "I"},
+        {"IOsetup", "MPGA", "MPG A", "I"}, {"IOsetup", "MPGB", "MPG B", "I"}, {"IOsetup", "EncoderA", "Encoder A", "I"}, {"IOsetup", "EncoderB", "Encoder B", "I"},
+        {"IOsetup", "M3", "M3 Spindle CW", "O"}, {"IOsetup", "M4", "M4 Spindle CCW", "O"}, {"IOsetup", "M7", "M7 Mist", "O"}, {"IOsetup", "M8", "M8 Flood", "O"},
+        {"IOsetup", "Spindlepwm", "Spindle PWM", "O"},
+        {"IOsetup", "Xenable", "Enable X", "O"}, {"IOsetup", "Yenable", "Enable Y", "O"}, {"IOsetup", "Zenable", "Enable Z", "O"},
+        {"IOsetup", "Aenable", "Enable A", "O"}, {"IOsetup", "Benable", "Enable B", "O"}, {"IOsetup", "Cenable", "Enable C", "O"},
+        {"Axissetup", "Xstep", "X Step", "O"}, {"Axissetup", "Xdir", "X Dir", "O"}, {"Axissetup", "Ystep", "Y Step", "O"}, {"Axissetup", "Ydir", "Y Dir", "O"},
+        {"Axissetup", "Zstep", "Z Step", "O"}, {"Axissetup", "Zdir", "Z Dir", "O"}, {"Axissetup", "Astep", "A Step", "O"}, {"Axissetup", "Adir", "A Dir", "O"},
+        {"Axissetup", "Bstep", "B Step", "O"}, {"Axissetup", "Bdir", "B Dir", "O"}, {"Axissetup", "Cstep", "C Step", "O"}, {"Axissetup", "Cdir", "C Dir", "O"}}
+
+    ''' <summary>
+    ''' Fills every pin's text from the profile (the live one or the foreign file): the host's pin
+    ''' functions, the analog channels' variables and attachments, and the pins that the enabled
+    ''' FaultSignals and Probing plug-ins use.
+    ''' </summary>
+    Private Sub LoadSettings()
+        For i As Integer = 0 To PinFunctions.GetLength(0) - 1
+            Dim key As String = PinFunctions(i, 1)
+            SetPinInfo(PinFunctions(i, 0), key + "port", key + "pin", key + "activelow", PinFunctions(i, 2), If(PinFunctions(i, 3) = "I", DigitalPort.IO.Input, DigitalPort.IO.Output))
+        Next
+
+        If AnalogPage > 0 Then
+            For ch As Integer = 1 To 4
+                Analog.SetAnInVar(ch, VarInfo(ReadKey("Analogsetup", "Input" + ch.ToString + "var", "0")))
+                Analog.SetAnOutVar(ch, VarInfo(ReadKey("Analogsetup", "Output" + ch.ToString + "var", "0")))
+                Dim attach As String = ReadKey("Analogsetup", "Input" + ch.ToString + "attach", "")
+                Analog.AttachToAnInput(ch) = AddInfo(Analog.AttachToAnInput(ch), attach)
+            Next
+        End If
+
+        If IsPluginEnabled("FaultSignals.dll") Then
+            For n As Integer = 1 To 15
+                Dim enabledstr As String = ReadKey("FaultSignals", "Enable" + n.ToString, "False")
+                Dim enabled As Boolean
+                If Not Boolean.TryParse(enabledstr, enabled) Then
+                    InvalidData("FaultSignals", "Enable" + n.ToString, enabledstr, "Boolean")
+                ElseIf enabled Then
+                    SetPinInfo("FaultSignals", "Port" + n.ToString, "Pin" + n.ToString, "ActiveLow" + n.ToString,
+                               ReadKey("FaultSignals", "Description" + n.ToString, "Fault signal " + n.ToString), DigitalPort.IO.Input)
+                End If
+            Next
+        End If
+
+        If IsPluginEnabled("Probing.dll") Then
+            SetPinInfo("Probing", "BlowerPort", "BlowerPin", "BlowerActiveLow", "Blower", DigitalPort.IO.Output)
+        End If
+    End Sub
+
     Private Sub InvalidData(ByVal section As String, ByVal key As String, ByVal value As String, ByVal typestr As String)
         Console.WriteLine("Pinout: LoadSettings - [" + section + "], " + key + ", value: '" + value + "', is not " + typestr)
         AddProblem("SetPinInfo - [" + section + "], " + key + ", value: '" + value + "', is not " + typestr)
