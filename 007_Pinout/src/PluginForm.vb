@@ -501,6 +501,7 @@ Partial Friend Class PluginForm
         ' Devices not listed keep no analog page and layout 0.
         AnalogPage = -1
         DisplayType = 0
+        DB25CheckPort = 0
         Select Case Device
             Case "UC300_5LPT", "UC300ETH_5LPT", "UC300ETH_UB1" : AnalogPage = 6
             Case "UC300ETH_M45" : AnalogPage = 6
@@ -669,7 +670,8 @@ Partial Friend Class PluginForm
     ''' Initialize the form
     '''
     Private Sub BuildForm()
-        btnConnector.Enabled = True
+        ' A board without ports (ISOBOB) has nothing to switch.
+        btnConnector.Enabled = DisplayType >= 0
         Try
             Select Case DisplayType
                 Case 0  'UC100, UC300, UC330
@@ -1440,7 +1442,7 @@ Partial Friend Class PluginForm
                         AddToInfo(curval, IIf(neg, "/", "") + infostr)
                         Ports(port - 1).SetInfo(pin, curval)
                         CheckIODir(Ports(port - 1).GetPinDir(pin), dir, port, pin, infostr)
-                    ElseIf port > 0 And port <= DevicePorts And pin > 0 And pin < 18 Then
+                    ElseIf port > 0 And port <> 2 And port <= DevicePorts And pin > 0 And pin < 18 Then
                         curval = Ports(port - 1).GetInfo(pin)
                         AddToInfo(curval, IIf(neg, "/", "") + infostr)
                         Ports(port - 1).SetInfo(pin, curval)

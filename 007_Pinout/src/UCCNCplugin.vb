@@ -117,12 +117,15 @@ Public Class UCCNCplugin
         End If
 
         Try
-            ' Controls are only updated once FormIsReady is set. This class only ever sets
-            ' ReloadFlag and never clears it.
+            ' Controls are only updated once FormIsReady is set. ReloadFlag holds the Apply button's
+            ' last state, so the form is reloaded once per press.
             If FormIsReady Then
                 MyForm.UpdateControls()
                 If UC.Getbuttonstate(167) Then
+                    If Not ReloadFlag Then MyForm.Invoke(New MethodInvoker(AddressOf MyForm.Reload))
                     ReloadFlag = True
+                Else
+                    ReloadFlag = False
                 End If
             End If
         Catch ex As Exception

@@ -33,6 +33,14 @@ Public Class PinoutTests
       run.Host.OnUI(Sub() DirectCast(run.Find(f, "tcPorts"), TabControl).SelectedIndex = 1)
       run.Host.Command("led 10 1")
       HostRun.WaitFor(Function() CBool(Call_(run, port1, "GetLED", 10)))
+
+      run.Host.Exec.Writekey("IOsetup", "M3pin", "3")
+      run.Host.Mainform.AS3.Switchbutton(True, 167)
+      HostRun.WaitFor(Function() CStr(Call_(run, port1, "GetInfo", 3)) = "M3 Spindle CW")
+      Threading.Thread.Sleep(300)
+      Assert.Equal("", Call_(run, port1, "GetInfo", 2))
+      Assert.Equal("/X Limit -", Call_(run, port1, "GetInfo", 10))
+      run.Host.Mainform.AS3.Switchbutton(False, 167)
     End Using
   End Sub
 End Class
