@@ -43,4 +43,35 @@ Public Class PinoutTests
       run.Host.Mainform.AS3.Switchbutton(False, 167)
     End Using
   End Sub
+
+  Private Shared Function FormField(run As HostRun, name As String) As Object
+    Dim f As Form = DirectCast(run.PluginField(Dll, "MyForm"), Form)
+    Dim flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
+    Return If(f.GetType.GetField(name, flags), f.GetType.GetField("_" & name, flags)).GetValue(f)
+  End Function
+
+  <Fact>
+  Public Sub TheBoardIdChoosesTheLayoutAndProblemsAreListed()
+    Using run As New HostRun("pinout-m44")
+      run.Host.Mainform.AS3.Setfieldtext("Device: UC300ETH_M44", 907)
+      run.Host.Exec.Writekey("IOsetup", "Estopport", "5")
+      run.Host.Exec.Writekey("IOsetup", "Estoppin", "5")
+      run.Host.Start(Dll)
+      Dim tabs = DirectCast(FormField(run, "tcPorts"), TabControl)
+      Assert.Contains("Input port", run.OnUI(Function() tabs.TabPages.Cast(Of TabPage).Select(Function(t) t.Text).ToArray()))
+      Assert.Equal("[4/I5]", Call_(run, Port(run, 3), "GetInfo", 1))
+      Assert.Contains("Invalid I/O pin for E-Stop: port 5, pin 5 is output", CStr(FormField(run, "Problems")))
+    End Using
+    Using run As New HostRun("pinout-isobob")
+      run.Host.Mainform.AS3.Setfieldtext("Device: UC300ETH_ISOBOB", 907)
+      run.Host.Start(Dll)
+      Assert.False(run.OnUI(Function() DirectCast(FormField(run, "btnConnector"), Button).Enabled))
+    End Using
+    Using run As New HostRun("pinout-unknown")
+      run.Host.Mainform.AS3.Setfieldtext("Device: XYZ", 907)
+      run.Host.Start(Dll)
+      Assert.Contains("Device type 'Device: XYZ' invalid", CStr(FormField(run, "Problems")))
+      Assert.Equal("UC100", FormField(run, "Device"))
+    End Using
+  End Sub
 End Class
