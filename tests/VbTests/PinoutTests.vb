@@ -74,4 +74,25 @@ Public Class PinoutTests
       Assert.Equal("UC100", FormField(run, "Device"))
     End Using
   End Sub
+
+  <Fact>
+  Public Sub TheConnectorSwitchesTheMonitorResetsAndCloseSavesThePosition()
+    Dim ini As String = Path.Combine(Application.StartupPath, "Plugins", "Pinout.ini")
+    Using run As New HostRun("pinout-buttons")
+      run.Host.Start(Dll)
+      Dim f As Form = DirectCast(run.PluginField(Dll, "MyForm"), Form)
+      Dim port1 As Object = Port(run, 0)
+      Dim wasDB25 As Boolean = CBool(Call_(run, port1, "IsDB25"))
+      run.Host.OnUI(Sub() DirectCast(FormField(run, "btnConnector"), Button).PerformClick())
+      Assert.NotEqual(wasDB25, CBool(Call_(run, port1, "IsDB25")))
+      Dim pinout As New IniReader(ini)
+      pinout.Write("FunctionMonitor", "Column1", "I,1,Only one")
+      run.Host.OnUI(Sub() DirectCast(FormField(run, "btnResetFnM"), Button).PerformClick())
+      Assert.StartsWith("I,38,X Limit -", pinout.ReadString("FunctionMonitor", "Column1"))
+      pinout.Write("Pinout", "WindowPos", "none")
+      run.Host.OnUI(Sub() DirectCast(FormField(run, "btnClose"), Button).PerformClick())
+      HostRun.WaitFor(Function() f.IsDisposed)
+      Assert.Matches("^-?\d+,-?\d+$", pinout.ReadString("Pinout", "WindowPos"))
+    End Using
+  End Sub
 End Class
