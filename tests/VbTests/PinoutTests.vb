@@ -95,4 +95,25 @@ Public Class PinoutTests
       Assert.Matches("^-?\d+,-?\d+$", pinout.ReadString("Pinout", "WindowPos"))
     End Using
   End Sub
+
+  <Fact>
+  Public Sub TheSmallViewKeepsItsLookAndBringsTheMainWindowBack()
+    Dim ini As New IniReader(Path.Combine(Application.StartupPath, "Plugins", "Pinout.ini"))
+    Using run As New HostRun("pinout-small")
+      run.Host.Start(Dll)
+      Dim f As Form = DirectCast(run.PluginField(Dll, "MyForm"), Form)
+      run.Host.OnUI(Sub() DirectCast(FormField(run, "btnSmallView"), Button).PerformClick())
+      Dim sv As Form = DirectCast(FormField(run, "svForm"), Form)
+      HostRun.WaitFor(Function() run.OnUI(Function() sv.Visible And Not f.Visible))
+      Dim item = Function(name As String) DirectCast(sv.GetType.GetField("_" & name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(sv), ToolStripMenuItem)
+      run.Host.OnUI(Sub()
+                      item("Opa50").PerformClick()
+                      item("BackDark").PerformClick()
+                      item("CloseToolStripMenuItem").PerformClick()
+                    End Sub)
+      HostRun.WaitFor(Function() run.OnUI(Function() f.Visible))
+      Assert.Equal(0.5, Double.Parse(ini.ReadString("SmallView", "Opacity"), Globalization.CultureInfo.InvariantCulture))
+      Assert.Equal("True", ini.ReadString("SmallView", "DarkTheme"))
+    End Using
+  End Sub
 End Class
