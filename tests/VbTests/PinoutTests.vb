@@ -33,6 +33,9 @@ Public Class PinoutTests
       run.Host.OnUI(Sub() DirectCast(run.Find(f, "tcPorts"), TabControl).SelectedIndex = 1)
       run.Host.Command("led 10 1")
       HostRun.WaitFor(Function() CBool(Call_(run, port1, "GetLED", 10)))
+      run.Host.OnUI(Sub() DirectCast(run.Find(f, "tcPorts"), TabControl).SelectedIndex = 0)
+      run.Host.Command("led 38 1")
+      HostRun.WaitFor(Function() CBool(DirectCast(FormField(run, "FnLEDState"), Boolean(,))(0, 0)))
 
       run.Host.Exec.Writekey("IOsetup", "M3pin", "3")
       run.Host.Mainform.AS3.Switchbutton(True, 167)
@@ -61,6 +64,16 @@ Public Class PinoutTests
       Assert.Contains("Input port", run.OnUI(Function() tabs.TabPages.Cast(Of TabPage).Select(Function(t) t.Text).ToArray()))
       Assert.Equal("[4/I5]", Call_(run, Port(run, 3), "GetInfo", 1))
       Assert.Contains("Invalid I/O pin for E-Stop: port 5, pin 5 is output", CStr(FormField(run, "Problems")))
+      Dim f As Form = DirectCast(run.PluginField(Dll, "MyForm"), Form)
+      f.BeginInvoke(New Action(Sub() DirectCast(FormField(run, "btnProblems"), Button).PerformClick()))
+      Dim dialog As Form = Nothing
+      HostRun.WaitFor(Function()
+                        dialog = run.OpenForms().FirstOrDefault(Function(x) x.Name = "ShowProblems" AndAlso x.Visible)
+                        Return dialog IsNot Nothing
+                      End Function)
+      Assert.Contains("port 5, pin 5 is output", run.OnUI(Function() run.Find(dialog, "TextBox1").Text))
+      run.Host.OnUI(Sub() DirectCast(run.Find(dialog, "btnClose"), Button).PerformClick())
+      HostRun.WaitFor(Function() Not run.OpenForms().Contains(dialog))
     End Using
     Using run As New HostRun("pinout-isobob")
       run.Host.Mainform.AS3.Setfieldtext("Device: UC300ETH_ISOBOB", 907)
