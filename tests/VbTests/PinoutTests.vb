@@ -75,6 +75,16 @@ Public Class PinoutTests
       run.Host.OnUI(Sub() DirectCast(run.Find(dialog, "btnClose"), Button).PerformClick())
       HostRun.WaitFor(Function() Not run.OpenForms().Contains(dialog))
     End Using
+    Using run As New HostRun("pinout-analog")
+      run.Host.Mainform.AS3.Setfieldtext("Device: UC300ETH_5LPT", 907)
+      run.Host.Exec.Writekey("Analogsetup", "Input1var", "5")
+      run.Host.Mainform.AS3.Setfieldtext("1234", 909)
+      run.Host.Start(Dll)
+      Dim analog As Control = DirectCast(FormField(run, "Analog"), Control)
+      Assert.Equal("#5", Call_(run, analog, "GetAnInVar", 1))
+      run.Host.OnUI(Sub() DirectCast(FormField(run, "tcPorts"), TabControl).SelectedIndex = 6)
+      HostRun.WaitFor(Function() run.OnUI(Function() run.Find(DirectCast(run.PluginField(Dll, "MyForm"), Form), "tbAnIn1").Text) = "1234")
+    End Using
     Using run As New HostRun("pinout-isobob")
       run.Host.Mainform.AS3.Setfieldtext("Device: UC300ETH_ISOBOB", 907)
       run.Host.Start(Dll)
