@@ -62,6 +62,14 @@ namespace CsTests
             return f;
         }
 
+        /// <summary>The first visible open form that matches, once there is one.</summary>
+        public Form WaitForm(Func<Form, bool> match)
+        {
+            Form f = null;
+            WaitFor(() => (f = OpenForms().FirstOrDefault(x => !x.IsDisposed && x.Visible && match(x))) != null);
+            return f;
+        }
+
         /// <summary>Runs a call on the thread of the form (or control) it reads.</summary>
         public static T On<T>(Control c, Func<T> f) { return (T)c.Invoke(f); }
 

@@ -10,11 +10,7 @@ Public Class AutoBackupProfileTests
 
   ''' <summary>Answers the message box that the plug-in shows, on its own thread.</summary>
   Private Shared Sub CloseMessageBox(run As HostRun)
-    Dim box As Form = Nothing
-    HostRun.WaitFor(Function()
-                      box = run.OpenForms().FirstOrDefault(Function(f) f.GetType.Name.Contains("MessageBox"))
-                      Return box IsNot Nothing
-                    End Function)
+    Dim box As Form = run.WaitForm(Function(f) f.GetType.Name.Contains("MessageBox"))
     box.Invoke(Sub() box.Controls.OfType(Of Button).First.PerformClick())
   End Sub
 

@@ -12,12 +12,7 @@ Public Class FaultSignalsTests
   End Function
 
   Private Shared Function MessageWindow(run As HostRun) As Form
-    Dim f As Form = Nothing
-    HostRun.WaitFor(Function()
-                      f = run.OpenForms().FirstOrDefault(Function(x) x.Text = "Fault Signals")
-                      Return f IsNot Nothing
-                    End Function)
-    Return f
+    Return run.WaitForm(Function(x) x.Text = "Fault Signals")
   End Function
 
   Private Shared Sub CloseMessageWindow(run As HostRun, w As Form)

@@ -197,11 +197,7 @@ Public Class OnScreenKeyboardTests
   ''' <summary>Clicks a button of a form that opens a modal one, without waiting for it, and returns the new form.</summary>
   Private Shared Function OpenFrom(run As HostRun, f As Form, button As String, name As String) As Form
     f.BeginInvoke(New Action(Sub() DirectCast(f.Controls.Find(button, True)(0), Button).PerformClick()))
-    Dim opened As Form = Nothing
-    HostRun.WaitFor(Function()
-                      opened = run.OpenForms().FirstOrDefault(Function(x) x.Name = name AndAlso x.Visible)
-                      Return opened IsNot Nothing
-                    End Function)
+    Dim opened As Form = run.WaitForm(Function(x) x.Name = name)
     Threading.Thread.Sleep(100)
     Return opened
   End Function
@@ -236,11 +232,7 @@ Public Class OnScreenKeyboardTests
       Assert.Equal("2+2", Input(f))
       sl = OpenFrom(run, fn, "btnClr", "SaveLoad")
       sl.BeginInvoke(New Action(Sub() DirectCast(sl.Controls.Find("btnM01", True)(0), Button).PerformClick()))
-      Dim box As Form = Nothing
-      HostRun.WaitFor(Function()
-                        box = run.OpenForms().FirstOrDefault(Function(x) x.GetType.Name.Contains("MessageBox"))
-                        Return box IsNot Nothing
-                      End Function)
+      Dim box As Form = run.WaitForm(Function(x) x.GetType.Name.Contains("MessageBox"))
       box.Invoke(Sub() box.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Yes").PerformClick())
       HostRun.WaitFor(Function() ini.ReadString("SavedExpressions", "Expression0", "x") = "")
       Threading.Thread.Sleep(200)
@@ -283,11 +275,7 @@ Public Class OnScreenKeyboardTests
       f = Open(run, Keyboard)
       Typed(f, "")
       PressKeyAsync(f, 11)
-      Dim prev As Form = Nothing
-      HostRun.WaitFor(Function()
-                        prev = run.OpenForms().FirstOrDefault(Function(x) x.Name = "SelectPrev" AndAlso x.Visible)
-                        Return prev IsNot Nothing
-                      End Function)
+      Dim prev As Form = run.WaitForm(Function(x) x.Name = "SelectPrev")
       HostRun.On(prev, Function()
                          Dim list = DirectCast(prev.Controls.Find("lbPrevList", True)(0), ListBox)
                          list.SelectedItem = "qA42"

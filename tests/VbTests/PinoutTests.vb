@@ -66,11 +66,7 @@ Public Class PinoutTests
       Assert.Contains("Invalid I/O pin for E-Stop: port 5, pin 5 is output", CStr(FormField(run, "Problems")))
       Dim f As Form = DirectCast(run.PluginField(Dll, "MyForm"), Form)
       f.BeginInvoke(New Action(Sub() DirectCast(FormField(run, "btnProblems"), Button).PerformClick()))
-      Dim dialog As Form = Nothing
-      HostRun.WaitFor(Function()
-                        dialog = run.OpenForms().FirstOrDefault(Function(x) x.Name = "ShowProblems" AndAlso x.Visible)
-                        Return dialog IsNot Nothing
-                      End Function)
+      Dim dialog As Form = run.WaitForm(Function(x) x.Name = "ShowProblems")
       Assert.Contains("port 5, pin 5 is output", run.OnUI(Function() run.Find(dialog, "TextBox1").Text))
       run.Host.OnUI(Sub() DirectCast(run.Find(dialog, "btnClose"), Button).PerformClick())
       HostRun.WaitFor(Function() Not run.OpenForms().Contains(dialog))
