@@ -57,9 +57,7 @@ namespace CsTests
 
         public Form WaitForm(string title)
         {
-            Form f = null;
-            WaitFor(() => (f = FindForm(title)) != null && f.IsHandleCreated && f.Visible);
-            return f;
+            return WaitForm(f => f.IsHandleCreated && f.Text.StartsWith(title));
         }
 
         /// <summary>The first visible open form that matches, once there is one.</summary>
