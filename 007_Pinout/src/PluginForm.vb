@@ -1,4 +1,4 @@
-Imports System.Threading
+﻿Imports System.Threading
 
 Partial Friend Class PluginForm
     Private UC As Plugininterface.Entry
@@ -1074,6 +1074,24 @@ Partial Friend Class PluginForm
                 Analog.AttachToAnInput(ch) = AddInfo(Analog.AttachToAnInput(ch), attach)
             Next
         End If
+
+        ' The host's triggers: an input pin presses a button, an output pin follows an LED.
+        For n As Integer = 1 To 16
+            Dim trigger As String = "Inputtrigger" + n.ToString
+            Dim code As String = ReadKey("Triggers", trigger + "button", "0")
+            If Not Integer.TryParse(code, Nothing) Then
+                InvalidData("Triggers", trigger + "button", code, "Integer")
+            ElseIf code <> "0" Then
+                SetPinInfo("Triggers", trigger + "port", trigger + "pin", trigger + "activelow", ButtonDesc(code), DigitalPort.IO.Input)
+            End If
+            trigger = "Outputtrigger" + n.ToString
+            code = ReadKey("Triggers", trigger + "LED", "0")
+            If Not Integer.TryParse(code, Nothing) Then
+                InvalidData("Triggers", trigger + "LED", code, "Integer")
+            ElseIf code <> "0" Then
+                SetPinInfo("Triggers", trigger + "port", trigger + "pin", LEDDesc(code), DigitalPort.IO.Output)
+            End If
+        Next
 
         If IsPluginEnabled("FaultSignals.dll") Then
             For n As Integer = 1 To 15

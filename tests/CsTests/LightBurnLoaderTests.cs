@@ -1,4 +1,4 @@
-using System.IO;
+﻿using System.IO;
 using System.Linq;
 using System.Windows.Forms;
 using Xunit;
@@ -108,7 +108,7 @@ namespace CsTests
                 run.WaitOutput("job_UCCNC.nc");
                 string[] outLines = File.ReadAllLines(Path.Combine(dir, "job_UCCNC.nc"));
                 Assert.Equal(new[] { "( LightBurn 1.0 )", "( [note] )", "M3", "M10 Q50", "G1 X2 F300", "M10 Q10", "G1 X3 ", "M11", "M11", "M5", "M2" }, outLines);
-                Assert.EndsWith("job_UCCNC.nc", run.Host.Exec.Getgcodefilename());
+                HostRun.WaitFor(() => run.Host.Exec.Getgcodefilename().EndsWith("job_UCCNC.nc"));
                 Assert.Contains("STATUS: OK: job_UCCNC.nc", run.Output);
             }
         }

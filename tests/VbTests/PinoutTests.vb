@@ -1,4 +1,4 @@
-Public Class PinoutTests
+﻿Public Class PinoutTests
   Const Dll As String = "Pinout.dll"
 
   Private Shared Function Port(run As HostRun, n As Integer) As Object
@@ -133,6 +133,49 @@ Public Class PinoutTests
       HostRun.WaitFor(Function() run.OnUI(Function() f.Visible))
       Assert.Equal(0.5, Double.Parse(ini.ReadString("SmallView", "Opacity"), Globalization.CultureInfo.InvariantCulture))
       Assert.Equal("True", ini.ReadString("SmallView", "DarkTheme"))
+    End Using
+  End Sub
+  <Fact>
+  Public Sub AForeignProfileShowsItsOwnPinsWithoutLiveInputsAndBack()
+    ' The file dialog opens in the working folder; a short name keeps Mono's combo box from scrolling.
+    Dim file As String = "foreign-pinout.pro"
+    Dim foreign As New IniReader(Path.Combine(Environment.CurrentDirectory, file))
+    For Each k In {"Statistics|UCdevicetype|UC100", "Triggers|Inputtrigger1button|128", "Triggers|Inputtrigger1port|1", "Triggers|Inputtrigger1pin|13",
+                   "Triggers|Outputtrigger1LED|54", "Triggers|Outputtrigger1port|1", "Triggers|Outputtrigger1pin|14"}
+      Dim p() As String = k.Split("|"c)
+      foreign.Write(p(0), p(1), p(2))
+    Next
+    Using run As New HostRun("pinout-own")
+      run.Host.Start(Dll)
+      Dim f As Form = DirectCast(run.PluginField(Dll, "MyForm"), Form)
+      f.BeginInvoke(New Action(Sub() DirectCast(FormField(run, "btnForeign"), Button).PerformClick()))
+      Dim open As Form = run.WaitForm(Function(x) x IsNot f AndAlso x.Text = "Open")
+      run.Host.OnUI(Sub()
+                      Dim all As New List(Of Control)
+                      Dim add As Action(Of Control) = Sub(c)
+                                                        all.Add(c)
+                                                        For Each child As Control In c.Controls
+                                                          add(child)
+                                                        Next
+                                                      End Sub
+                      add(open)
+                      all.OfType(Of ComboBox).First(Function(c) c.GetType Is GetType(ComboBox) And c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
+                      all.OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
+                    End Sub)
+      Dim selectDevice As Form = run.WaitForm(Function(x) x.Name = "SelectDevice")
+      run.Host.OnUI(Sub() DirectCast(run.Find(selectDevice, "btnSelect"), Button).PerformClick())
+      HostRun.WaitFor(Function() run.OnUI(Function() f.Text.EndsWith("- Foreign profile")))
+      Dim port1 As Object = Port(run, 0)
+      Assert.Equal("Cyclestart", Call_(run, port1, "GetInfo", 13))
+      Assert.Equal("Cyclerunning", Call_(run, port1, "GetInfo", 14))
+      run.Host.OnUI(Sub() DirectCast(FormField(run, "tcPorts"), TabControl).SelectedIndex = 1)
+      run.Host.Command("led 13 1")
+      Threading.Thread.Sleep(300)
+      Assert.False(CBool(Call_(run, port1, "GetLED", 13)))
+      run.Host.OnUI(Sub() DirectCast(FormField(run, "btnUCCNC"), Button).PerformClick())
+      Assert.DoesNotContain("Foreign", run.OnUI(Function() f.Text))
+      run.Host.OnUI(Sub() DirectCast(FormField(run, "tcPorts"), TabControl).SelectedIndex = 1)
+      HostRun.WaitFor(Function() CBool(Call_(run, Port(run, 0), "GetLED", 13)))
     End Using
   End Sub
 End Class
