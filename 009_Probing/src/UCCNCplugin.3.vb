@@ -67,7 +67,7 @@ Partial Public Class UCCNCplugin
         ProbeRWS.SetSection("Probing")
 
         ' PSet must already hold at least 12 slots, one per PMode value 0 to 11. This count
-        ' matches the 12-button "Mode" group and the 0 To 11 loops in the default, load and save
+        ' matches General plus the 11-button "Mode" group and the 0 To 11 loops in the default, load and save
         ' code.
         For n As Integer = 0 To 11
             PSet(n) = New ProbeSettings(Me, CType(n, PMode))
@@ -78,7 +78,7 @@ Partial Public Class UCCNCplugin
         FixedProbeCoords.LED = FixedProbeCoordsSavedLED
 
         'Define interface button groups to simplify the processing
-        AddGroup("Mode", ModeBtnBase, 12)
+        AddGroup("Mode", ModeBtnBase, 11)
         AddGroup("ToolProbeMode", ToolProbeModeBtnBase, 3)
         AddGroup("InnerCorner", InnerCornerSelectBtnBase, 4)
         AddGroup("OuterCorner", OuterCornerSelectBtnBase, 4)
@@ -384,9 +384,9 @@ Partial Public Class UCCNCplugin
             ProbeRWS.Read("SafeX", pSafeX, 0)
             ProbeRWS.Read("SafeY", pSafeY, 0)
             ProbeRWS.Read("SafeZ", pSafeZ, 0)
-            ProbeRWS.Read("SafeXPositive", SafeXPositive, False)
-            ProbeRWS.Read("SafeYPositive", SafeYPositive, False)
-            ProbeRWS.Read("SafeZPositive", SafeZPositive, False)
+            ProbeRWS.Read("SafeXPositive", SafeXPositive, True)
+            ProbeRWS.Read("SafeYPositive", SafeYPositive, True)
+            ProbeRWS.Read("SafeZPositive", SafeZPositive, True)
 
             ProbeRWS.Read("SaveMobileProbePos", SaveMobileProbePos, False)
             ProbeRWS.Read("SaveWpReferences", SaveWpReferences, False)
@@ -423,7 +423,7 @@ Partial Public Class UCCNCplugin
                     ProbeRWS.TryParse(par(PostInc(ptr)), MobileProbeCoords.Plane, 0)
                     For x As Integer = 1 To 6
                         ' For each axis the move flag comes before the coordinate, matching the
-                        ' Move(x), Axis(x) order in SaveSettings.
+                        ' Move(x), Coord(x) order in SaveSettings.
                         ProbeRWS.TryParse(par(PostInc(ptr)), blnTemp, False)
                         ProbeRWS.TryParse(par(PostInc(ptr)), sngTemp, 0)
                         MobileProbeCoords.SetAxis(x, sngTemp, blnTemp)
@@ -519,7 +519,7 @@ Partial Public Class UCCNCplugin
             ' "MobileProbePos".
             temp = MobileProbeCoords.IsSaved.ToString & "," & MobileProbeCoords.Plane.ToString
             For x As Integer = 1 To 6
-                temp = temp & "," & MobileProbeCoords.Move(x).ToString & "," & MobileProbeCoords.Axis(x).ToString
+                temp = temp & "," & MobileProbeCoords.Move(x).ToString & "," & MobileProbeCoords.Coord(x).ToString
             Next
             temp = temp & "," & MobileRefBase.ToString & "," & MobileWpReferenced.ToString & "," & MobileWpOffset.ToString
             ' When SaveMobileProbePos is off, nothing is written and any earlier record stays in
@@ -529,7 +529,7 @@ Partial Public Class UCCNCplugin
 
             temp = FixedProbeCoords.IsSaved.ToString & "," & FixedProbeCoords.Plane.ToString
             For x As Integer = 1 To 6
-                temp = temp & "," & FixedProbeCoords.Move(x).ToString & "," & FixedProbeCoords.Axis(x).ToString
+                temp = temp & "," & FixedProbeCoords.Move(x).ToString & "," & FixedProbeCoords.Coord(x).ToString
             Next
             temp = temp & "," & FixedRefBase.ToString & "," & FixedWpReferenced.ToString & "," & FixedWpOffset.ToString
             ' The fixed position record is written on every save, whether or not IsSaved is True.

@@ -294,8 +294,8 @@ Partial Public Class UCCNCplugin
                 Case "OUTERCORNER"
                     OuterCornerSelect = .Selected
                 Case "BLOWMODE"
-                    If .Selected = BMode.DuringMove Then
-                        ' DuringMove is accepted only if BlowPort and BlowPin form a valid output.
+                    If .Selected = BlowModes.BlowWithOutput Then
+                        ' BlowWithOutput is accepted only if BlowPort and BlowPin form a valid output.
                         ' These are the stored variables, which are refreshed from their fields
                         ' only by VarsFromFields.
                         If UC.IsValidPortPin(BlowPort, BlowPin, True) Then

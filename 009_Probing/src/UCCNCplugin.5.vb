@@ -23,7 +23,7 @@ Partial Public Class UCCNCplugin
         If Not CodeSync("G90 G94") Then Exit Sub
         ' Tool probing refuses to start unless every axis is referenced. The other modes only get
         ' the "not homed" warning below.
-        If ProbeMode = PMode.ToolProbe AndAlso Not CheckAllReferenced() Then Exit Sub
+        If ProbeMode = PMode.Tool AndAlso Not CheckAllReferenced() Then Exit Sub
 
         '''Check probe modes, end
 
@@ -41,15 +41,15 @@ Partial Public Class UCCNCplugin
         Results.Clear()
 
         Select Case ProbeMode
-            Case PMode.ToolProbe
+            Case PMode.Tool
                 ProbeTool()
-            Case PMode.SimpleEdge
+            Case PMode.Simple
                 ProbeSimple()
-            Case PMode.SimpleAngle
+            Case PMode.Angle
                 ProbeAngle()
-            Case PMode.SimplePocket
+            Case PMode.Pocket
                 ProbePocket()
-            Case PMode.SimpleOuter
+            Case PMode.Outer
                 ProbeOuter()
             Case PMode.InnerCorner
                 ProbeInnerCorner()
@@ -78,8 +78,8 @@ Partial Public Class UCCNCplugin
     ''' </summary>
     Private Function CheckParameters() As Boolean
         Select Case ProbeMode
-            Case PMode.ToolProbe, PMode.SimpleEdge, PMode.SimplePocket
-                If ProbeMode = PMode.ToolProbe And ToolProbeMode = 0 Then
+            Case PMode.Tool, PMode.Simple, PMode.Pocket
+                If ProbeMode = PMode.Tool And ToolProbeMode = 0 Then
                     DebugInfoStat("Tool probe mode not selected!")
                     Return False
                 End If
@@ -87,7 +87,7 @@ Partial Public Class UCCNCplugin
                     DebugInfoStat("Axis1 not selected!")
                     Return False
                 End If
-            Case PMode.SimpleAngle, PMode.SimpleOuter
+            Case PMode.Angle, PMode.Outer
                 If pAxis1 = 0 Or pAxisC = 0 Then
                     DebugInfoStat("Axis1 or Clearance axis not selected!")
                     Return False
@@ -125,12 +125,12 @@ Partial Public Class UCCNCplugin
         End Select
 
         Select Case ProbeMode
-            Case PMode.ToolProbe, PMode.SimpleEdge, PMode.SimplePocket
+            Case PMode.Tool, PMode.Simple, PMode.Pocket
                 If pAxis1P = 0 Then
                     DebugInfoStat("P1 must not be zero!")
                     Return False
                 End If
-            Case PMode.SimpleAngle, PMode.SimpleOuter
+            Case PMode.Angle, PMode.Outer
                 If pAxis1P = 0 Or pAxisCC = 0 Then
                     DebugInfoStat("P1 and C must not be zero!")
                     Return False
@@ -208,7 +208,7 @@ Partial Public Class UCCNCplugin
         Pm = CType(ProbeMode, PMode)
         Result = Result & "ProbeMode is " & Pm.ToString()
         Select Case ProbeMode
-            Case PMode.ToolProbe
+            Case PMode.Tool
                 Result = Result & ", ToolProbeMode is " & ToolProbeMode.ToString
             Case PMode.InnerCorner
                 Result = Result & ", Corner is " & InnerCornerSelect.ToString
@@ -421,7 +421,7 @@ Partial Public Class UCCNCplugin
 
         Select Case Buttonnumber
             Case SetAsWpProbePosBtn
-                If ProbeMode <> PMode.ToolProbe Then Exit Sub
+                If ProbeMode <> PMode.Tool Then Exit Sub
                 If IsResetActive() Then Exit Sub
                 If Confirm("Save current as workpiece probe position?") Then
                     TouchProbeWpCoords.SaveCurrentMach()
@@ -438,7 +438,7 @@ Partial Public Class UCCNCplugin
                 ProbeInWpProbePos = lEna
                 UC.Switchbutton(True, lEna, Buttonnumber)
             Case GotoWpProbePosBtn
-                If ProbeMode <> PMode.ToolProbe Then Exit Sub
+                If ProbeMode <> PMode.Tool Then Exit Sub
                 If IsResetActive() Then Exit Sub
                 If TouchProbeWpCoords.IsSaved Then
                     UC.Switchbutton(True, True, GotoWpProbePosBtn)
@@ -505,7 +505,7 @@ Partial Public Class UCCNCplugin
             ' Example: a saved mobile position of -50.0 with a stored offset of 2.5 gives a target
             ' of -47.5 on that axis.
             For lTotal = 1 To 6
-                lOffset.SetAxis(lTotal, MobileProbeCoords.Pos(lTotal) + lOffset.Pos(lTotal), MobileProbeCoords.Move(lTotal))
+                lOffset.SetAxis(lTotal, MobileProbeCoords.Coord(lTotal) + lOffset.Coord(lTotal), MobileProbeCoords.Move(lTotal))
             Next
 
             DebugInfo("Offset for tool " & LastTool.ToString() & ": " & lOffset.ToString(True))
@@ -569,19 +569,19 @@ Partial Public Class UCCNCplugin
 
         Select Case Buttonnumber
             Case SetAsMobileProbePosBtn
-                If ProbeMode <> PMode.ToolProbe Or ToolProbeMode <> 2 Then Exit Sub
+                If ProbeMode <> PMode.Tool Or ToolProbeMode <> 2 Then Exit Sub
                 If IsResetActive() Then Exit Sub
                 UC.Switchbutton(True, True, SetAsMobileProbePosBtn)
                 SetAsMobileProbePos()
                 UC.Switchbutton(True, False, SetAsMobileProbePosBtn)
             Case SetAsFixedProbePosBtn
-                If ProbeMode <> PMode.ToolProbe Or ToolProbeMode <> 3 Then Exit Sub
+                If ProbeMode <> PMode.Tool Or ToolProbeMode <> 3 Then Exit Sub
                 If IsResetActive() Then Exit Sub
                 UC.Switchbutton(True, True, SetAsFixedProbePosBtn)
                 SetAsFixedProbePos()
                 UC.Switchbutton(True, False, SetAsFixedProbePosBtn)
             Case GotoProbePosBtn
-                If ProbeMode <> PMode.ToolProbe Then Exit Sub
+                If ProbeMode <> PMode.Tool Then Exit Sub
                 If ToolProbeMode = 2 Then
                     If IsResetActive() Then Exit Sub
                     If Not CheckAllReferenced() Then Exit Sub
@@ -604,12 +604,12 @@ Partial Public Class UCCNCplugin
                     End If
                 End If
             Case RefCurrentAsWpBtn
-                If ProbeMode <> PMode.ToolProbe Then Exit Sub
+                If ProbeMode <> PMode.Tool Then Exit Sub
                 UC.Switchbutton(True, True, RefCurrentAsWpBtn)
                 ReferenceAsWorkpiece(True)
                 UC.Switchbutton(True, False, RefCurrentAsWpBtn)
             Case RefProbeAsWpBtn
-                If ProbeMode <> PMode.ToolProbe Then Exit Sub
+                If ProbeMode <> PMode.Tool Then Exit Sub
                 UC.Switchbutton(True, True, RefProbeAsWpBtn)
                 ReferenceAsWorkpiece(False)
                 UC.Switchbutton(True, False, RefProbeAsWpBtn)
@@ -698,7 +698,7 @@ Partial Public Class UCCNCplugin
         Dim lInd As Integer
 
         For lInd = 1 To 6
-            UC.Setfieldtext(True, Results.FD(MobileProbeCoords.Pos(lInd)), MobileProbePosFldBase + lInd - 1)
+            UC.Setfieldtext(True, Results.FD(MobileProbeCoords.Coord(lInd)), MobileProbePosFldBase + lInd - 1)
         Next
 
         UC.Switchbutton(True, MobileProbeCoords.Move(4), MobileProbePosAEnaBtn)
@@ -711,7 +711,7 @@ Partial Public Class UCCNCplugin
         Dim lInd As Integer
 
         For lInd = 1 To 6
-            UC.Setfieldtext(True, Results.FD(FixedProbeCoords.Pos(lInd)), FixedProbePosFldBase + lInd - 1)
+            UC.Setfieldtext(True, Results.FD(FixedProbeCoords.Coord(lInd)), FixedProbePosFldBase + lInd - 1)
         Next
 
         UC.Switchbutton(True, FixedProbeCoords.Move(4), FixedProbePosAEnaBtn)
@@ -752,7 +752,7 @@ Partial Public Class UCCNCplugin
             If current Then
                 ' "current" takes the present machine coordinate of the probed axis as the
                 ' workpiece surface. Otherwise the workpiece is probed first.
-                probeOffset = lCurrentMachCoord.Pos(3 - lPlane)
+                probeOffset = lCurrentMachCoord.Coord(3 - lPlane)
             Else
                 If Not ToolProbe(True) Then Exit Sub
                 probeOffset = LastProbeMachCorr

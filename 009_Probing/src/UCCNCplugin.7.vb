@@ -3,51 +3,8 @@ Imports System.Windows.Forms
 
 Partial Public Class UCCNCplugin
 
-    Friend UC As Plugininterface.Entry
-
-    Friend Const _ProbeLED As Integer = 37
-    Friend Const _SafeProbeModeLED As Integer = 243
-    Friend Const _XHomedLED As Integer = 56
-    Friend Const _ProbedOKLED As Integer = 244
-
-#Region "Backend variables"
-
-    Private ProbeMode As Integer, MobileProbeCoords As AllAxes, FixedProbeCoords As AllAxes
-    Private pSafeXYZ As Double
-    Private PauseBeforeProbe, InfoMode As Boolean
-    Private SafeXPositive, SafeYPositive, SafeZPositive As Boolean
-    Private LimitTraverseSpeed As Boolean, TraverseSpeedLimit As Double
-    Private IsToolProbe As Boolean
-    Private BlowMode, BlowPort, BlowPin As Integer, BlowActiveLow As Boolean, BlowTime As Double, BlowType As Integer
-    Private ToolChangeCoords As AllAxes
-    Private SavedCoords As AllAxes
-    Private IsProbeRunning As Boolean
-    Private Paused As Boolean, PauseTextFlashCnt As Integer, PauseText As String
-    Private Const PauseStatusText As String = "Probe paused."
-    Friend MSettings As MachineSettings
-    Private KeysEnabled As Boolean
-    Private Inform As InfoForm, InfoFile As String, InfoShown As Boolean
-    Private PluginEnabled As Boolean
-    Friend _verstr As String
-    Friend _debug As Boolean
-    Private _internal_log As List(Of String), _myinfoenabled As Boolean
-    Private _emulator, _doG31post As Boolean, _G31post As String
-
-#End Region
-
-#Region "Configurable items"
-
-    Private BtnBase, LEDBase, FldBase As Integer
-    Private LastBtn, LastLED, LastFld As Integer
-    Private StartProbeBtn, InfoBtn, BlowerBtn As Integer
-    Private ProbePausedLED, ProbeInProgressLED As Integer
-    Private StatusFld As Integer
-#End Region
-
 #Region "Move accross the table"
 
-
-    Private SMTresult As Boolean
     ''' <summary>
     ''' Retracts along the axis perpendicular to the active plane, then moves the in-plane axes,
     ''' then moves that axis to its target last. With plane 0 the perpendicular axis is 3 - 0 = 3
@@ -251,17 +208,17 @@ Partial Public Class UCCNCplugin
 
     Friend Enum PMode
         General = 0
-        ToolProbe = 1
-        SimpleProbe = 2
-        AngleProbe = 3
-        PocketProbe = 4
-        OuterProbe = 5
-        InnerCornerProbe = 6
-        OuterCornerProbe = 7
-        RectInnerProbe = 8
-        CircleInnerProbe = 9
-        RectOuterProbe = 10
-        CircleOuterProbe = 11
+        Tool = 1
+        Simple = 2
+        Angle = 3
+        Pocket = 4
+        Outer = 5
+        InnerCorner = 6
+        OuterCorner = 7
+        RectInner = 8
+        CircleInner = 9
+        RectOuter = 10
+        CircleOuter = 11
     End Enum
 
 
@@ -440,7 +397,8 @@ Partial Public Class UCCNCplugin
 #Region "Auxilary Name / Axis translate"
 
     Friend Function AxisFromName(ByVal sAxis As String) As Integer
-        ' 1-based position; 0 when the name is not found.
+        ' 1-based position; 0 when the name is empty or not found.
+        If sAxis = "" Then Return 0
         AxisFromName = InStr("XYZABC", sAxis)
     End Function
 

@@ -193,7 +193,16 @@ namespace UCCNC
         void Print(string s) { host.Print(s); }
 
         // G-code and program
-        internal void RunCode(string code) { macrostopped = false; Print("CODE: " + code); }
+        internal void RunCode(string code)
+        {
+            macrostopped = false;
+            Print("CODE: " + code);
+            lock (machpos)
+            {
+                foreach (string line in code.Split('\n')) Execute(line.ToUpperInvariant());
+                UpdateDRO();
+            }
+        }
         public void CodesyncCallfromplugin(string code) { RunCode(code); }
         public void CodelistCallfromplugin(List<string> codes) { foreach (string c in codes) RunCode(c); }
         public void Loadfile(string filename)
@@ -270,7 +279,87 @@ namespace UCCNC
         public void ChangeaxisDROvalue(int axis, string val) { }
         public void Setlaserimage(Image img, double x, double y, double w, double h, double overrun) { }
 
-        // Machine
+        // Machine: moves end at once; work offsets per fixture G54..G59, G92, tool offset (Z)
+        public double[,] workoffsets = new double[6, 6];
+        public double[] g92 = new double[6];
+        public double tooloffset;
+        public string motion = "G0", plane = "G17";
+        /// <summary>Per axis, the machine positions where a G31 move meets a surface.</summary>
+        public readonly List<double>[] surfaces = Enumerable.Range(0, 6).Select(i => new List<double>()).ToArray();
+
+        double Offset(int a) { return workoffsets[fixture - 54, a] + g92[a] + (a == 2 ? tooloffset : 0); }
+
+        /// <summary>One line: G0/G1 (G53: machine coordinates), G31, G10 L2 Pn, G4, plane and fixture; the rest is only logged.</summary>
+        void Execute(string line)
+        {
+            var g = new List<double>();
+            var axes = new Dictionary<int, double>();
+            double p = 0, l = 0;
+            foreach (System.Text.RegularExpressions.Match m in System.Text.RegularExpressions.Regex.Matches(line, @"([A-Z])\s*([-+]?[0-9]*\.?[0-9]+)"))
+            {
+                double v = double.Parse(m.Groups[2].Value, System.Globalization.CultureInfo.InvariantCulture);
+                char c = m.Groups[1].Value[0];
+                int axis = "XYZABC".IndexOf(c);
+                if (c == 'G') g.Add(v);
+                else if (c == 'P') p = v;
+                else if (c == 'L') l = v;
+                else if (axis >= 0) axes[axis] = v;
+            }
+            foreach (double code in g)
+            {
+                if (code == 0 || code == 1) motion = "G" + code;
+                if (code >= 17 && code <= 19) plane = "G" + code;
+                if (code >= 54 && code <= 59) fixture = (int)code;
+            }
+            if (g.Contains(10) && l == 2)
+            {
+                int f = p == 0 ? fixture - 54 : (int)p - 1;
+                foreach (var a in axes) workoffsets[f, a.Key] = a.Value;
+                return;
+            }
+            if (g.Contains(4) || axes.Count == 0) return;
+            double[] start = (double[])machpos.Clone(), end = (double[])machpos.Clone();
+            foreach (var a in axes) end[a.Key] = g.Contains(53) ? a.Value : a.Value + Offset(a.Key);
+            double t = 1;
+            bool hit = false;
+            if (g.Contains(31))
+            {
+                for (int a = 0; a < 6; a++)
+                    lock (surfaces[a])
+                        foreach (double s in surfaces[a])
+                        {
+                            if (end[a] == start[a]) continue;
+                            double ts = (s - start[a]) / (end[a] - start[a]);
+                            if (ts > 0 && ts <= t) { t = ts; hit = true; }
+                        }
+            }
+            for (int a = 0; a < 6; a++) machpos[a] = start[a] + t * (end[a] - start[a]);
+            if (!g.Contains(31)) return;
+            for (int a = 0; a < 6; a++) ivars[5061 + a] = machpos[a] - Offset(a);
+            ivars[5060] = hit ? 0 : 1;
+            SetLED(hit, 244);
+            Print(hit ? "PROBE: contact" : "PROBE: no contact");
+        }
+
+        /// <summary>The DRO fields: machine and work positions, offsets, tool and the modal text.</summary>
+        internal void UpdateDRO()
+        {
+            UCScreen s = mainform.AS3;
+            for (int a = 0; a < 6; a++)
+            {
+                s.Setfield(machpos[a], 871 + a);
+                s.Setfield(g92[a], 500 + a);
+                for (int f = 0; f < 6; f++)
+                {
+                    s.Setfield(workoffsets[f, a], 133 + 6 * f + a);
+                    s.Setfield(machpos[a] - workoffsets[f, a] - g92[a] - (a == 2 ? tooloffset : 0), 97 + 6 * f + a);
+                }
+            }
+            s.Setfield(tooloffset, 169);
+            s.Setfield(currenttool, 897);
+            s.Setfieldtext(motion + "|" + plane + "|G40|G49|G50|G" + fixture + "|G64|G69|G90|G94|G98", 877);
+        }
+
         public bool IsMoving() { return false; }
         public double GetXmachpos() { return machpos[0]; }
         public double GetYmachpos() { return machpos[1]; }
@@ -294,10 +383,16 @@ namespace UCCNC
         public double Getactualmodalcode(int group) { return 0; }
         public void Setaxishomestate(int axis, bool homed) { SetLED(homed, 56 + axis); }
         public void Disableproberadius(bool disable) { SetLED(disable, 262); }
-        public Tooltablestruct[] Gettooltabledata() { return tooltable; }
+        /// <summary>Tool diameters from the profile, [Tooltablevalues] Tooldiameter&lt;n&gt;.</summary>
+        public Tooltablestruct[] Gettooltabledata()
+        {
+            for (int i = 1; i < tooltable.Length; i++)
+                double.TryParse(Readkey("Tooltablevalues", "Tooldiameter" + i, "0"), System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, out tooltable[i].Dia);
+            return tooltable;
+        }
         public int Getcurrenttool() { return currenttool; }
         public int Getnewtool() { return currenttool; }
-        public void Setcurrenttool(int n) { currenttool = n; }
+        public void Setcurrenttool(int n) { currenttool = n; lock (machpos) UpdateDRO(); }
         public int JogOnSpeed(int axis, bool dir, double speed) { return 0; }
         public int AddLinearMoveRel(int axis, double step, int count, double speed, bool dir) { return 0; }
         public void Swapaxis(int a1, int a2) { }

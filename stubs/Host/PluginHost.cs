@@ -81,6 +81,7 @@ namespace Host
             Mainform.AS3.Setfieldtext("Licensed to: ", 901);
             Mainform.AS3.Setfieldtext("Mode: Demo", 906);
             Mainform.AS3.Setfieldtext("Device: UC100", 907);
+            Exec.UpdateDRO();
         }
 
         Assembly ResolveFromPlugins(object sender, ResolveEventArgs args)
@@ -176,7 +177,11 @@ namespace Host
         /// <summary>A press of host button n: every plug-in's Buttonpress_event.</summary>
         public void PressButton(int n, bool onscreen)
         {
+            // Apply (167) and Save (168) stay down for a moment, as a press the plug-ins can see.
+            bool apply = n == 167 || n == 168;
+            if (apply) Mainform.AS3.Switchbutton(true, n);
             foreach (Plugin p in Plugins) Call(p, "Buttonpress_event", n, onscreen);
+            if (apply) { Thread.Sleep(200); Mainform.AS3.Switchbutton(false, n); }
         }
 
         /// <summary>Callbutton: the host's own effect for the codes it knows, then every plug-in's Buttonpress_event.</summary>
@@ -188,6 +193,8 @@ namespace Host
                 case 513: SetReset(false); break;
                 case 144: SetReset(!Exec.GetLED(25)); break;
                 case 130: StopPressed(); break;
+                case 545: Exec.SetLED(true, 243); break;
+                case 546: Exec.SetLED(false, 243); break;
             }
             PressButton(n, false);
         }
@@ -273,6 +280,7 @@ namespace Host
                 case "broadcast": Exec.Informplugins(rest1); break;
                 case "fixture":
                     Exec.fixture = n;
+                    lock (Exec.machpos) Exec.UpdateDRO();
                     foreach (Plugin p in Plugins) Call(p, "Fixturechanged_event", n);
                     break;
                 case "reset": SetReset(n == 1); break;
@@ -282,6 +290,17 @@ namespace Host
                     foreach (Plugin p in Plugins) Call(p, "Macroerrormessage_event", new object[] { lines });
                     break;
                 case "load": Exec.Loadfile(rest1); break;
+                case "code": Exec.RunCode(rest1); break;
+                case "surface":
+                    int axis = w.Length > 1 ? "XYZABC".IndexOf(w[1].ToUpperInvariant()) : -1;
+                    if (axis < 0) { Print("SURFACE: X, Y, Z, A, B or C"); break; }
+                    lock (Exec.surfaces[axis])
+                    {
+                        Exec.surfaces[axis].Clear();
+                        foreach (string s in rest1.Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries).Skip(1)) Exec.surfaces[axis].Add(double.Parse(s, CultureInfo.InvariantCulture));
+                        Print("SURFACE " + w[1] + ": " + string.Join(" ", Exec.surfaces[axis]));
+                    }
+                    break;
                 case "quit": Quit(); return false;
                 default: Print("UNKNOWN COMMAND: " + line); break;
             }
