@@ -264,6 +264,14 @@ namespace Host
                     if (w.Length > 2) Exec.Setvar(double.Parse(w[2], CultureInfo.InvariantCulture), n);
                     Print("VAR " + n + ": " + Exec.Getvar(n).ToString(CultureInfo.InvariantCulture));
                     break;
+                case "combo":
+                    if (rest2 != null)
+                    {
+                        if (!scr.Getlist(n).Contains(rest2)) scr.Addcomboboxitem(rest2, n);
+                        scr.Updatecomboboxselection(scr.Getlist(n).IndexOf(rest2), n);
+                    }
+                    Print("COMBO " + n + ": " + scr.Getcomboboxselection(n));
+                    break;
                 case "check":
                     if (w.Length > 2) scr.Setcheckboxstate(w[2] == "1", n);
                     Print("CHECK " + n + ": " + (scr.Getcheckboxstate(n) ? 1 : 0));
