@@ -95,7 +95,7 @@
   End Sub
 
   <Fact>
-  Public Sub TheConnectorSwitchesTheMonitorResetsAndCloseSavesThePosition()
+  Public Sub TheConnectorSwitchesTheMonitorResetsJogStopsWhileActiveAndCloseSavesThePosition()
     Dim ini As String = Path.Combine(Application.StartupPath, "Plugins", "Pinout.ini")
     Using run As New HostRun("pinout-buttons")
       run.Host.Start(Dll)
@@ -108,6 +108,12 @@
       pinout.Write("FunctionMonitor", "Column1", "I,1,Only one")
       run.Host.OnUI(Sub() DirectCast(FormField(run, "btnResetFnM"), Button).PerformClick())
       Assert.StartsWith("I,38,X Limit -", pinout.ReadString("FunctionMonitor", "Column1"))
+      ' Without a window manager nothing activates a window, so the form's own events are raised.
+      Dim raise = Sub(name As String) run.Host.OnUI(Sub() GetType(Form).GetMethod(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f, {EventArgs.Empty}))
+      raise("OnActivated")
+      Assert.True(run.Host.Exec.jogdisabled)
+      raise("OnDeactivate")
+      Assert.False(run.Host.Exec.jogdisabled)
       pinout.Write("Pinout", "WindowPos", "none")
       run.Host.OnUI(Sub() DirectCast(FormField(run, "btnClose"), Button).PerformClick())
       HostRun.WaitFor(Function() f.IsDisposed)
@@ -141,7 +147,8 @@
     Dim file As String = "foreign-pinout.pro"
     Dim foreign As New IniReader(Path.Combine(Environment.CurrentDirectory, file))
     For Each k In {"Statistics|UCdevicetype|UC100", "Triggers|Inputtrigger1button|128", "Triggers|Inputtrigger1port|1", "Triggers|Inputtrigger1pin|13",
-                   "Triggers|Outputtrigger1LED|54", "Triggers|Outputtrigger1port|1", "Triggers|Outputtrigger1pin|14"}
+                   "Triggers|Outputtrigger1LED|54", "Triggers|Outputtrigger1port|1", "Triggers|Outputtrigger1pin|14",
+                   "IOsetup|Probeport|1", "IOsetup|Probepin|13"}
       Dim p() As String = k.Split("|"c)
       foreign.Write(p(0), p(1), p(2))
     Next
@@ -166,7 +173,7 @@
       run.Host.OnUI(Sub() DirectCast(run.Find(selectDevice, "btnSelect"), Button).PerformClick())
       HostRun.WaitFor(Function() run.OnUI(Function() f.Text.EndsWith("- Foreign profile")))
       Dim port1 As Object = Port(run, 0)
-      Assert.Equal("Cyclestart", Call_(run, port1, "GetInfo", 13))
+      Assert.Equal("Probe, Cyclestart", Call_(run, port1, "GetInfo", 13))
       Assert.Equal("Cyclerunning", Call_(run, port1, "GetInfo", 14))
       run.Host.OnUI(Sub() DirectCast(FormField(run, "tcPorts"), TabControl).SelectedIndex = 1)
       run.Host.Command("led 13 1")
