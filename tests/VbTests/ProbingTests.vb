@@ -90,7 +90,7 @@ Public Class ProbingTests
   End Sub
 
   <Fact>
-  Public Sub TheModeAxisAndToggleButtonsSelectAndTheStatusShowsThePlan()
+  Public Sub TheModeAxisAndToggleButtonsSelectTheStatusShowsThePlanAndTheToolItsDiameter()
     Using run = Start("probing-select")
       Press(run, 804, 822)
       Assert.Equal("Find center in X", Field(run, 2700))
@@ -104,6 +104,9 @@ Public Class ProbingTests
       Assert.Equal("Probe -Y, move back, probe +X, move back", Field(run, 2700))
       Press(run, 853)
       Assert.True(run.Host.Mainform.AS3.Getbuttonstate(853))
+      run.Host.Exec.Writekey("Tooltablevalues", "Tooldiameter3", "6")
+      run.Host.Exec.Setcurrenttool(3)
+      HostRun.WaitFor(Function() Field(run, 2705) = "6")
     End Using
   End Sub
 
