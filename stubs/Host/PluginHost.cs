@@ -59,12 +59,13 @@ namespace Host
                 mf.CreateControl();
                 IntPtr h = mf.Handle;
                 ready.Set();
-                // Mono's X11 driver can throw from its own message queue when plug-ins touch
-                // controls from other threads; the loop then runs on.
+                // Mono's X11 driver can throw from its own message queue (InvalidOperationException,
+                // NullReferenceException) when plug-ins touch controls from other threads; the
+                // loop then runs on.
                 while (true)
                 {
                     try { Application.Run(); return; }
-                    catch (InvalidOperationException e) { Print("UI: " + e.Message); }
+                    catch (Exception e) when (e is InvalidOperationException || e is NullReferenceException) { Print("UI: " + e.Message); }
                 }
             });
             ui.SetApartmentState(ApartmentState.STA);
