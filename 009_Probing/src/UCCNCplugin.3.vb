@@ -67,8 +67,8 @@ Partial Public Class UCCNCplugin
         ProbeRWS.SetSection("Probing")
 
         ' PSet must already hold at least 12 slots, one per PMode value 0 to 11. This count
-        ' matches General plus the 11-button "Mode" group and the 0 To 11 loops in the default, load and save
-        ' code.
+        ' matches General plus the 11-button "Mode" group and the 0 To 11 loops in the default,
+        ' load and save code.
         For n As Integer = 0 To 11
             PSet(n) = New ProbeSettings(Me, CType(n, PMode))
         Next
