@@ -1,4 +1,4 @@
-﻿Imports System.Threading
+Imports System.Threading
 
 Partial Friend Class PluginForm
     Private UC As Plugininterface.Entry
