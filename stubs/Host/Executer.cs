@@ -287,7 +287,8 @@ namespace UCCNC
         /// <summary>Per axis, the machine positions where a G31 move meets a surface.</summary>
         public readonly List<double>[] surfaces = Enumerable.Range(0, 6).Select(i => new List<double>()).ToArray();
 
-        double Offset(int a) { return workoffsets[fixture - 54, a] + g92[a] + (a == 2 ? tooloffset : 0); }
+        /// <summary>Work position = machine position - offset, for fixture f (0 = G54) and axis a.</summary>
+        double Offset(int f, int a) { return workoffsets[f, a] + g92[a] + (a == 2 ? tooloffset : 0); }
 
         /// <summary>One line: G0/G1 (G53: machine coordinates), G31, G10 L2 Pn, G4, plane and fixture; the rest is only logged.</summary>
         void Execute(string line)
@@ -319,7 +320,7 @@ namespace UCCNC
             }
             if (g.Contains(4) || axes.Count == 0) return;
             double[] start = (double[])machpos.Clone(), end = (double[])machpos.Clone();
-            foreach (var a in axes) end[a.Key] = g.Contains(53) ? a.Value : a.Value + Offset(a.Key);
+            foreach (var a in axes) end[a.Key] = g.Contains(53) ? a.Value : a.Value + Offset(fixture - 54, a.Key);
             double t = 1;
             bool hit = false;
             if (g.Contains(31))
@@ -335,7 +336,7 @@ namespace UCCNC
             }
             for (int a = 0; a < 6; a++) machpos[a] = start[a] + t * (end[a] - start[a]);
             if (!g.Contains(31)) return;
-            for (int a = 0; a < 6; a++) ivars[5061 + a] = machpos[a] - Offset(a);
+            for (int a = 0; a < 6; a++) ivars[5061 + a] = machpos[a] - Offset(fixture - 54, a);
             ivars[5060] = hit ? 0 : 1;
             SetLED(hit, 244);
             Print(hit ? "PROBE: contact" : "PROBE: no contact");
@@ -352,7 +353,7 @@ namespace UCCNC
                 for (int f = 0; f < 6; f++)
                 {
                     s.Setfield(workoffsets[f, a], 133 + 6 * f + a);
-                    s.Setfield(machpos[a] - workoffsets[f, a] - g92[a] - (a == 2 ? tooloffset : 0), 97 + 6 * f + a);
+                    s.Setfield(machpos[a] - Offset(f, a), 97 + 6 * f + a);
                 }
             }
             s.Setfield(tooloffset, 169);
