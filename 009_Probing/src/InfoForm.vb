@@ -9,7 +9,7 @@ Friend Class InfoForm
     Private ReadOnly MessageLabel As New Label With {.Dock = DockStyle.Fill, .TextAlign = ContentAlignment.MiddleCenter}
     Private Browser As WebBrowser
     Private HelpFile As String = ""
-    Private Anchor As String = ""
+    Private HelpAnchor As String = ""
 
     Public Sub New(ByVal plugin As UCCNCplugin)
         Me.Plugin = plugin
@@ -22,7 +22,7 @@ Friend Class InfoForm
     Friend Sub SetInfo(ByVal path As String)
         Dim hash As Integer = path.IndexOf("#"c)
         HelpFile = If(hash >= 0, path.Substring(0, hash), path)
-        Anchor = If(hash >= 0, path.Substring(hash), "")
+        HelpAnchor = If(hash >= 0, path.Substring(hash), "")
         If IO.File.Exists(HelpFile) Then
             MessageLabel.Text = ""
             If IsHandleCreated Then ShowHelpFile()
@@ -47,7 +47,7 @@ Friend Class InfoForm
             Controls.Add(Browser)
             Browser.BringToFront()
         End If
-        Browser.Navigate(New Uri(HelpFile).AbsoluteUri & Anchor)
+        Browser.Navigate(New Uri(HelpFile).AbsoluteUri & HelpAnchor)
     End Sub
 
 End Class
