@@ -35,6 +35,7 @@ namespace Plugins
             lblText.MaximumSize = new Size(600, 0);
             pnlButtons.FlowDirection = FlowDirection.RightToLeft;
             pnlButtons.AutoSize = true;
+            pnlButtons.AutoSizeMode = AutoSizeMode.GrowAndShrink;
             Controls.Add(picIcon);
             Controls.Add(lblText);
             Controls.Add(pnlButtons);

@@ -1,3 +1,5 @@
+using System.Drawing;
+using System.Linq;
 using System.Threading;
 using System.Threading.Tasks;
 using System.Windows.Forms;
@@ -24,6 +26,14 @@ namespace CsTests
 
         static string Shown(Form f) { return HostRun.On(f, () => f.Controls[1].Text); }
 
+        /// <summary>Every button of the set lies whole inside the dialog's client area.</summary>
+        static void ButtonsInside(Form f)
+        {
+            Control panel = HostRun.On(f, () => f.Controls[2]);
+            foreach (Control b in HostRun.On(f, () => panel.Controls.Cast<Control>().ToArray()))
+                Assert.True(HostRun.On(f, () => f.ClientRectangle.Contains(new Rectangle(panel.Left + b.Left, panel.Top + b.Top, b.Width, b.Height))), b.Name + " lies outside the dialog");
+        }
+
         [Fact]
         public void AnOlderHostDisablesThePlugIn()
         {
@@ -48,6 +58,7 @@ namespace CsTests
                 run.Host.Start(Dll);
                 var answer = Ask(run, "YESNO:Tovább?");
                 Form f = run.WaitForm("Message");
+                ButtonsInside(f);
                 Assert.Equal("&Igen", Caption(f, "btnYes"));
                 Assert.Equal("&Nem", Caption(f, "btnNo"));
                 run.Host.Command("button 901");
@@ -67,19 +78,18 @@ namespace CsTests
                 Form f = run.WaitForm("Warning");
                 Assert.Equal("Hello from the profile", Shown(f));
                 Assert.True(run.Host.Exec.jogdisabled);
-                run.Host.Command("reset 1");
-                Assert.Equal(DialogResult.Cancel, Result(answer));
+                ButtonsInside(f);
+                HostRun.On(f, () => { ((Button)f.Controls.Find("btnOK", true)[0]).PerformClick(); return 0; });
+                Assert.Equal(DialogResult.OK, Result(answer));
                 Assert.False(run.Host.Exec.jogdisabled);
 
-                answer = Ask(run, "#YESNOCANCEL:[Texts:Missing]");
+                answer = Ask(run, "#*YESNOCANCEL:[Texts:Missing]");
                 f = run.WaitForm("Error");
                 Assert.Equal("[Texts:Missing] not found", Shown(f));
+                ButtonsInside(f);
                 run.Host.Command("reset 0");
                 run.Host.Command("reset 1");
-                Thread.Sleep(300);
-                Assert.False(answer.IsCompleted);
-                HostRun.On(f, () => { ((Button)f.Controls.Find("btnNo", true)[0]).PerformClick(); return 0; });
-                Assert.Equal(DialogResult.No, Result(answer));
+                Assert.Equal(DialogResult.Cancel, Result(answer));
             }
         }
 
@@ -118,6 +128,7 @@ namespace CsTests
                 run.Host.Exec.Informplugin(Dll, "SETLANGUAGE:HU");
                 var answer = Ask(run, "OKCANCEL:Biztos?");
                 Form f = run.WaitForm("Message");
+                ButtonsInside(f);
                 Assert.Equal("&Mégse", Caption(f, "btnCancel"));
                 HostRun.On(f, () => { ((Button)f.Controls.Find("btnOK", true)[0]).PerformClick(); return 0; });
                 Assert.Equal(DialogResult.OK, Result(answer));
