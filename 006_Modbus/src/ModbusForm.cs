@@ -33,7 +33,7 @@ namespace Modbus
             tree.HideSelection = false;
             tree.AfterSelect += (s, e) => ShowEditor();
             editor.SetBounds(256, 8, 376, 330);
-            errors.SetBounds(256, 344, 376, 128);
+            errors.SetBounds(256, 344, 376, 64);
             Controls.AddRange(new Control[] { tree, editor, errors });
             AddButton("btnAddConnection", "Add connection", 8, (s, e) => { NewConnection("Connection"); Changed(); });
             AddButton("btnAddFunction", "Add function", 90, (s, e) => AddFunction());
@@ -90,13 +90,16 @@ namespace Modbus
             for (int k = i; k < Modbus.conns.Count; k++) Modbus.conns[k].Setconnectionnumber(k);
         }
 
-        /// <summary>Redraws the tree, saves the configuration and runs the enabled connections.</summary>
+        /// <summary>Redraws the tree, saves the configuration and runs the enabled connections anew, with their edited details.</summary>
         private void Changed()
         {
             Modbus.GenerateTree(tree);
             Pluginmain.SaveConfig();
             foreach (MyModbus.ModbusConnection c in Modbus.conns)
-                if (c.Enabled) c.Modloopinst.Start(); else c.Modloopinst.Stop();
+            {
+                c.Modloopinst.Stop();
+                if (c.Enabled) c.Modloopinst.Start();
+            }
         }
 
         /// <summary>The objects whose fields the selected node edits.</summary>

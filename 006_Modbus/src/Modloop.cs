@@ -28,6 +28,7 @@ namespace Modbus
         {
             if (running) return;
             running = true;
+            Errors = new MyModbus.Modbuserror();
             thread = new Thread(Loop) { IsBackground = true };
             thread.Start();
         }

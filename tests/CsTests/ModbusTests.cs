@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Drawing;
 using System.Linq;
 using System.Net;
 using System.Net.Sockets;
@@ -165,23 +166,35 @@ namespace CsTests
         }
 
         [Fact]
-        public void ErrorsAreRecordedShownAndRequestsRetried()
+        public void ErrorsAreRecordedShownAndRequestsRetriedAndAnAppliedEditReachesTheRunningConnection()
         {
             using (var slave = new Slave())
+            using (var second = new Slave())
             using (var run = new HostRun("modbus-errors"))
             {
-                Configure(run, slave.Port, "True,Read_HoldingRegisters,95,10,100");
+                slave.Registers[0] = 1;
+                second.Registers[0] = 2;
+                Configure(run, slave.Port, "True,Read_HoldingRegisters,0,1,100", "True,Read_HoldingRegisters,95,10,110");
                 run.Host.Exec.Writekey("Modbus", "C0.Retrycount", "2");
                 run.Host.Start(Dll);
                 run.Host.Command("show " + Dll);
                 Form f = run.WaitForm("Modbus");
-                run.OnUI(() => { TreeView t = (TreeView)run.Find(f, "tree"); t.SelectedNode = t.Nodes[0]; return 0; });
-                HostRun.WaitFor(() => run.OnUI(() => run.Find(f, "errors").Text).Contains("Slave exception 2"));
-                slave.Silent = true;
-                int before = slave.Requests;
-                HostRun.WaitFor(() => run.OnUI(() => run.Find(f, "errors").Text).Contains("Connection error"));
-                Assert.True(slave.Requests - before >= 3);
-                slave.Dispose();
+                TreeView t = (TreeView)run.Find(f, "tree");
+                Func<string> errors = () => run.OnUI(() => run.Find(f, "errors").Text);
+                run.OnUI(() => { t.SelectedNode = t.Nodes[0]; return 0; });
+                HostRun.WaitFor(() => Reg(run, 100) == 1 && errors().Contains("Slave exception 2"));
+
+                Button apply = (Button)run.Find(f, "btnApply");
+                Assert.Same(apply, run.OnUI(() => f.GetChildAtPoint(new Point(apply.Left + apply.Width / 2, apply.Top + apply.Height / 2))));
+                run.OnUI(() => { run.Find(f, "Portnumber").Text = second.Port.ToString(); apply.PerformClick(); return 0; });
+                HostRun.WaitFor(() => Reg(run, 100) == 2);
+                run.OnUI(() => { t.SelectedNode = t.Nodes[0].Nodes[1]; ((Button)run.Find(f, "btnRemove")).PerformClick(); t.SelectedNode = t.Nodes[0]; return 0; });
+                HostRun.WaitFor(() => errors().Contains("Connection OK") && !errors().Contains("Slave exception"));
+
+                second.Silent = true;
+                int before = second.Requests;
+                HostRun.WaitFor(() => errors().Contains("Connection error"));
+                Assert.True(second.Requests - before >= 3);
             }
         }
     }
