@@ -23,9 +23,9 @@ namespace Plugins
 
         private void Grabfunction_Load(object sender, EventArgs e)
         {
-            // founditem and rownum are set by Selectfunctionrowbycodenumber, which must run before
-            // the form loads. rownum counts rows in Items order, so it indexes the same row that
-            // matched.
+            // The list sorts its rows once it is shown, so the row of the code is counted again here,
+            // in the order that Items[rownum] reads.
+            Selectfunctionrowbycodenumber(originalkey);
             if (founditem)
             {
                 listView1.Items[rownum].Selected = true;

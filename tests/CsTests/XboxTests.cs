@@ -33,15 +33,15 @@ namespace CsTests
         {
             using (var run = new HostRun("xbox-grab"))
             {
-                run.Host.Exec.Writekey("Xbox360controller", "Callcodesdown3", "144");
+                run.Host.Exec.Writekey("Xbox360controller", "Callcodesdown3", "513");
                 run.Host.Start(Dll);
-                Assert.Equal(144, Codes(run, "Callcodesdown")[3]);
+                Assert.Equal(513, Codes(run, "Callcodesdown")[3]);
                 Form f = run.WaitForm("Xbox360 controller");
                 f.BeginInvoke(new Action(() => ((Button)run.Find(f, "Setdown3")).PerformClick()));
                 Form grab = run.WaitForm("Grabfunction");
                 ListView list = (ListView)run.Find(grab, "listView1");
                 Assert.Equal(run.Host.Exec.Getbuttonsdescriptions().Count, run.OnUI(() => list.Items.Count));
-                Assert.Equal("144", run.OnUI(() => list.SelectedItems[0].Text));
+                Assert.Equal("513", run.OnUI(() => list.SelectedItems[0].Text));
                 run.OnUI(() =>
                 {
                     list.SelectedItems[0].Selected = false;
