@@ -166,7 +166,7 @@ Partial Friend Class PluginForm
     '''
     ''' Reload settings button
     '''
-    Private Sub btnReload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReload.Click
+    Friend Sub btnReload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReload.Click
         ResetProblems()
         Reload()
         tcPorts.Focus()

@@ -118,11 +118,11 @@ Public Class UCCNCplugin
 
         Try
             ' Controls are only updated once FormIsReady is set. ReloadFlag holds the Apply button's
-            ' last state, so the form is reloaded once per press.
+            ' last state, so the form is reloaded once per press, as the Reload settings button does.
             If FormIsReady Then
                 MyForm.UpdateControls()
                 If UC.Getbuttonstate(167) Then
-                    If Not ReloadFlag Then MyForm.Invoke(New MethodInvoker(AddressOf MyForm.Reload))
+                    If Not ReloadFlag Then MyForm.Invoke(New MethodInvoker(Sub() MyForm.btnReload_Click(MyForm, EventArgs.Empty)))
                     ReloadFlag = True
                 Else
                     ReloadFlag = False

@@ -18,6 +18,7 @@
     If File.Exists(ini) Then File.Delete(ini)
     Using run As New HostRun("pinout")
       For Each k In {"IOsetup|Xlimitminusport|1", "IOsetup|Xlimitminuspin|10", "IOsetup|Xlimitminusactivelow|True", "IOsetup|M3port|1", "IOsetup|M3pin|2",
+                     "IOsetup|Xhomeport|1", "IOsetup|Xhomepin|4", "IOsetup|Yhomeport|1", "IOsetup|Yhomepin|5",
                      "Plugins_enabled|FaultSignals.dll|True", "FaultSignals|Enable1|True", "FaultSignals|Port1|1", "FaultSignals|Pin1|11", "FaultSignals|Description1|Door open"}
         Dim p() As String = k.Split("|"c)
         run.Host.Exec.Writekey(p(0), p(1), p(2))
@@ -37,11 +38,17 @@
       run.Host.Command("led 38 1")
       HostRun.WaitFor(Function() CBool(DirectCast(FormField(run, "FnLEDState"), Boolean(,))(0, 0)))
 
+      Assert.Contains("Invalid I/O pin for X Home: port 1, pin 4 is output", CStr(FormField(run, "Problems")))
       run.Host.Exec.Writekey("IOsetup", "M3pin", "3")
+      run.Host.Exec.Writekey("IOsetup", "Xhomepin", "12")
       run.Host.Mainform.AS3.Switchbutton(True, 167)
       HostRun.WaitFor(Function() CStr(Call_(run, port1, "GetInfo", 3)) = "M3 Spindle CW")
       Threading.Thread.Sleep(300)
       Assert.Equal("", Call_(run, port1, "GetInfo", 2))
+      ' The problems are listed anew: the mended one is gone, the other one is listed once.
+      Dim problems As String = CStr(FormField(run, "Problems"))
+      Assert.DoesNotContain("X Home", problems)
+      Assert.Single(Text.RegularExpressions.Regex.Matches(problems, "Invalid I/O pin for Y Home: port 1, pin 5 is output"))
       Assert.Equal("/X Limit -", Call_(run, port1, "GetInfo", 10))
       run.Host.Mainform.AS3.Switchbutton(False, 167)
     End Using
