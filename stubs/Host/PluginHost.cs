@@ -82,6 +82,7 @@ namespace Host
             Mainform.AS3.Setfieldtext("Licensed to: ", 901);
             Mainform.AS3.Setfieldtext("Mode: Demo", 906);
             Mainform.AS3.Setfieldtext("Device: UC100", 907);
+            Mainform.AS3.Setfieldtext("4", 195);
             Exec.UpdateDRO();
         }
 

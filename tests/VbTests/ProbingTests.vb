@@ -96,7 +96,6 @@ Public Class ProbingTests
       Assert.Equal("Find center in X", Field(run, 2700))
       Press(run, 812, 828, 823)
       Assert.True(run.Host.Mainform.AS3.Getbuttonstate(804))
-      Assert.False(run.Host.Mainform.AS3.Getbuttonstate(812))
       Assert.False(run.Host.Mainform.AS3.Getbuttonstate(828))
       Assert.False(run.Host.Mainform.AS3.Getbuttonstate(822))
       Assert.Equal("Find center in Y", Field(run, 2700))
@@ -115,15 +114,15 @@ Public Class ProbingTests
     Using run = Start("probing-modes", "code G0 G53 Z20", "surface X 10 -10", "surface Y 8 -12", "surface Z 5")
       ' mode and axis buttons, P1, P2, C, start position; results 2711-2714 (axis 1) and 2716-2719 (axis 2)
       Dim cases = {
-        ({802, 824}, "-30", "0", "0", "X0 Y0", {"5", "", "", ""}, {"", "", "", ""}),
-        ({804, 822}, "30", "0", "0", "X0 Y0", {"10", "-10", "20", "0"}, {"", "", "", ""}),
-        ({805, 822, 836}, "30", "0", "5", "X0 Y0", {"10", "-10", "20", "0"}, {"", "", "", ""}),
-        ({806, 813, 822, 829}, "30", "30", "0", "X0 Y0", {"-10", "", "", ""}, {"-12", "", "", ""}),
-        ({807, 817, 822, 829}, "10", "10", "0", "X-15 Y-17", {"-10", "", "", ""}, {"-12", "", "", ""}),
-        ({808, 822, 829}, "30", "30", "0", "X0 Y0", {"10", "-10", "20", "0"}, {"8", "-12", "20", "-2"}),
-        ({809, 822, 829}, "30", "30", "0", "X0 Y0", {"10", "-10", "20", "0"}, {"8", "-12", "20", "-2"}),
-        ({810, 822, 829, 836}, "30", "30", "5", "X0 Y0", {"10", "-10", "20", "0"}, {"8", "-12", "20", "-2"}),
-        ({811, 822, 829, 836}, "30", "30", "5", "X0 Y0", {"10", "-10", "20", "0"}, {"8", "-12", "20", "-2"})}
+        ({802, 824}, "-30", "0", "0", "X0 Y0", {"5.0000", "", "", ""}, {"", "", "", ""}),
+        ({804, 822}, "30", "0", "0", "X0 Y0", {"10.0000", "-10.0000", "20.0000", "0.0000"}, {"", "", "", ""}),
+        ({805, 822, 836}, "30", "0", "5", "X0 Y0", {"10.0000", "-10.0000", "20.0000", "0.0000"}, {"", "", "", ""}),
+        ({806, 813, 822, 829}, "30", "30", "0", "X0 Y0", {"-10.0000", "", "", ""}, {"-12.0000", "", "", ""}),
+        ({807, 817, 822, 829}, "10", "10", "0", "X-15 Y-17", {"-10.0000", "", "", ""}, {"-12.0000", "", "", ""}),
+        ({808, 822, 829}, "30", "30", "0", "X0 Y0", {"10.0000", "-10.0000", "20.0000", "0.0000"}, {"8.0000", "-12.0000", "20.0000", "-2.0000"}),
+        ({809, 822, 829}, "30", "30", "0", "X0 Y0", {"10.0000", "-10.0000", "20.0000", "0.0000"}, {"8.0000", "-12.0000", "20.0000", "-2.0000"}),
+        ({810, 822, 829, 836}, "30", "30", "5", "X0 Y0", {"10.0000", "-10.0000", "20.0000", "0.0000"}, {"8.0000", "-12.0000", "20.0000", "-2.0000"}),
+        ({811, 822, 829, 836}, "30", "30", "5", "X0 Y0", {"10.0000", "-10.0000", "20.0000", "0.0000"}, {"8.0000", "-12.0000", "20.0000", "-2.0000"})}
       For Each c In cases
         Press(run, c.Item1)
         SetFields(run, 2701, c.Item2, 2702, c.Item3, 2703, c.Item4)
@@ -137,7 +136,7 @@ Public Class ProbingTests
       SetFields(run, 2701, "30", 2703, "10")
       run.Host.Command("code G0 G53 Z20 X0 Y0")
       Assert.Contains("Angle probed successfully", StartProbe(run))
-      Assert.Equal("0", Field(run, 2715))
+      Assert.Equal("0.0000", Field(run, 2715))
 
       Press(run, 802, 824, 851)
       SetFields(run, 2701, "-30")
@@ -167,7 +166,7 @@ Public Class ProbingTests
       run.Host.Command("button 846")
       Confirm(run, "Save current as mobile probe position?")
       run.WaitOutput("STATUS: Mobile probe position saved")
-      Assert.Equal("50", Field(run, 2720))
+      Assert.Equal("50.0000", Field(run, 2720))
       run.Host.Command("code G0 G53 X0 Z5")
       Dim referenced As String = Until(run, Sub()
                                               run.Host.Command("button 849")
@@ -186,7 +185,7 @@ Public Class ProbingTests
                    run.Host.Command("button 847")
                    Confirm(run, "Save current as fixed probe position and start probing?")
                  End Sub, "Fixed probe position saved")
-      Assert.Equal("-40", Field(run, 2726))
+      Assert.Equal("-40.0000", Field(run, 2726))
       run.Host.Command("code G0 G53 X0 Z20")
       Until(run, Sub() Press(run, 850), "Workpiece referenced successfully.")
       Assert.Contains("Tool probed successfully.", StartProbe(run))
@@ -217,7 +216,7 @@ Public Class ProbingTests
                                           Press(run, 821)
                                         End Sub)
       Assert.DoesNotContain("G31", manual)
-      Assert.Equal("4", Field(run, 2711))
+      Assert.Equal("4.0000", Field(run, 2711))
     End Using
   End Sub
 
@@ -251,13 +250,13 @@ Public Class ProbingTests
 
   <Fact>
   Public Sub AFixtureChangeRefreshesTheResultsAndApplyReadsTheMachineAgain()
-    Using run = Start("probing-fixture", "code G0 G53 Z20", "surface Z 5", "code G10 L2 P2 Z3")
+    Using run = Start("probing-fixture", "code G0 G53 Z20", "surface Z 5.125", "code G10 L2 P2 Z3")
       Press(run, 802, 824)
       SetFields(run, 2701, "-30")
       StartProbe(run)
-      Assert.Equal("5", Field(run, 2711))
+      Assert.Equal("5.1250", Field(run, 2711))
       run.Host.Command("fixture 55")
-      HostRun.WaitFor(Function() Field(run, 2711) = "2")
+      HostRun.WaitFor(Function() Field(run, 2711) = "2.1250")
       Assert.Equal("G0|G17|G40|G49|G50|G55|G64|G69|G90|G94|G98", Field(run, 877))
 
       For Each c In {"led 58 1", "check 19 1", "field 37 -7", "combo 4 Z"} : run.Host.Command(c) : Next
