@@ -188,7 +188,8 @@ namespace CsTests
                 Assert.Same(apply, run.OnUI(() => f.GetChildAtPoint(new Point(apply.Left + apply.Width / 2, apply.Top + apply.Height / 2))));
                 run.OnUI(() => { run.Find(f, "Portnumber").Text = second.Port.ToString(); apply.PerformClick(); return 0; });
                 HostRun.WaitFor(() => Reg(run, 100) == 2);
-                run.OnUI(() => { t.SelectedNode = t.Nodes[0].Nodes[1]; ((Button)run.Find(f, "btnRemove")).PerformClick(); t.SelectedNode = t.Nodes[0]; return 0; });
+                // Selecting a child expands its parent; within Begin/EndUpdate Mono's tree does not scroll the window, which can hang its X11 driver.
+                run.OnUI(() => { t.BeginUpdate(); t.SelectedNode = t.Nodes[0].Nodes[1]; t.EndUpdate(); ((Button)run.Find(f, "btnRemove")).PerformClick(); t.SelectedNode = t.Nodes[0]; return 0; });
                 HostRun.WaitFor(() => errors().Contains("Connection OK") && !errors().Contains("Slave exception"));
 
                 second.Silent = true;
