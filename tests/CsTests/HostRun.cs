@@ -88,13 +88,13 @@ namespace CsTests
 
         public Control Find(Form f, string name) { return OnUI(() => f.Controls.Find(name, true).FirstOrDefault()); }
 
-        /// <summary>Ends the host; the Console plug-in's writer is taken off the process's Console.</summary>
+        /// <summary>Ends the host and closes its forms before it returns; the Console plug-in's writer is taken off the process's Console.</summary>
         public void Dispose()
         {
             Host.Quit();
             Console.SetOut(console);
             Thread.Sleep(100);
-            Host.Mainform.BeginInvoke(new Action(Application.ExitThread));
+            Host.Mainform.Invoke(new Action(Application.ExitThread));
         }
     }
 }
