@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.Threading;
 using System.Windows.Forms;
 
@@ -270,7 +271,7 @@ namespace Plugins
             try
             {
                 s = UC.Getfield(true, 902).Trim().Substring(18);
-                Double.TryParse(s, out d);
+                Double.TryParse(s, NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out d);
                 if (d < MinimumVersion)
                 {
                     DebugInfoStat("*** requires UCCNC " + MinimumVersion.ToString() + " or later");
@@ -570,11 +571,12 @@ namespace Plugins
         }
         /// <summary>
         /// Index 0 is skipped, so only the second and later lines are echoed, and blank ones are
-        /// dropped. This relies on consoleForm having been created, which happens only after a
-        /// successful InitEvent.
+        /// dropped. consoleForm exists only after a successful InitEvent, so a disabled plugin
+        /// returns first.
         /// </summary>
         private void MacroErrorMessageEvent(string[] MessageLines)
         {
+            if (!PluginEnabled) return;
             if (consoleForm.ShowMacroErrorMessages && MessageLines.Length > 0)
             {
                 for (int i = 1; i < MessageLines.Length; i++)

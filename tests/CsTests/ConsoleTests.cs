@@ -26,6 +26,8 @@ namespace CsTests
                 Assert.Equal(false, run.Host.Exec.Informplugin(Dll, "IsPluginEnabled"));
                 Assert.Null(Lines(run));
                 Assert.Contains("STATUS: *** This version of Console plugin", run.Output);
+                object plugin = ((Plugininterface.Entry)run.Host.Find(Dll).Entry).Plugproperties.plugininstance;
+                plugin.GetType().GetMethod("Macroerrormessage_event").Invoke(plugin, new object[] { new[] { "M1000.txt", "bad line" } });
             }
         }
 
