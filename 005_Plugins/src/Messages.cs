@@ -254,10 +254,11 @@ namespace Plugins
             try
             {
                 // This assumes field 902 holds a fixed-length 18-character prefix followed by the
-                // version number. A shorter text throws, and the catch below reports it. If the
-                // parse fails, versionval is 0, so the plug-in stays disabled.
+                // version number, written with a '.' whatever the culture. A shorter text throws,
+                // and the catch below reports it. If the parse fails, versionval is 0, so the
+                // plug-in stays disabled.
                 string guiVersionString = UC.Getfield(true, 902).Trim().Substring(18);
-                double.TryParse(guiVersionString, out versionval);
+                double.TryParse(guiVersionString, System.Globalization.NumberStyles.Float | System.Globalization.NumberStyles.AllowThousands, System.Globalization.CultureInfo.InvariantCulture, out versionval);
                 if (versionval < MinimumVersion)
                 {
                     // The two status lines are sent in reverse reading order, likely because the

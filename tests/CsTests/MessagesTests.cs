@@ -146,7 +146,8 @@ namespace CsTests
         {
             using (var run = new HostRun("msg-messages"))
             {
-                run.Host.Start(Dll);
+                // the host's version text keeps its '.' under a culture with a ',' decimal
+                run.Host.OnUI(() => { Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("fr-FR"); run.Host.Start(Dll); });
                 Assert.Equal(true, run.Host.Exec.Informplugin(Dll, null));
                 Assert.Equal(true, run.Host.Exec.Informplugin(Dll, "ISPLUGINENABLED"));
                 Assert.Equal("1.0", run.Host.Exec.Informplugin(Dll, "GETVERSION"));
