@@ -120,8 +120,8 @@ namespace Plugins
             // Tell the form it can really close now
             mustclose = true;
 
-            // Close the form, calls PluginForm_FormClosing again, mustclose above = true
-            Close();
+            // Close the form on its own thread, calls PluginForm_FormClosing again, mustclose above = true
+            BeginInvoke(new MethodInvoker(Close));
         }
 
 

@@ -6,6 +6,7 @@ using System.Windows.Forms;
 using System.Threading;
 using System.IO;
 using System.Collections.Generic;
+using System.Globalization;
 
 namespace Plugins
 {
@@ -275,7 +276,7 @@ namespace Plugins
 				// The version number is taken from character 18 onward of field 902. A parse
 				// failure leaves 0, which is below MinimumVersion and disables the plugin.
 				vstr = UC.Getfield(true, 902).Trim().Substring(18);
-				double.TryParse(vstr, out UCCNCVersion);
+				double.TryParse(vstr, NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out UCCNCVersion);
 				if (UCCNCVersion < MinimumVersion) {
 					DebugInfoStat("*** requires UCCNC " + MinimumVersion.ToString() + " or later");
 					DebugInfoStat("*** This version of LightBurn Loader plugin");
@@ -725,7 +726,7 @@ namespace Plugins
 								// words before the first M3 are stripped silently. The last parsed
 								// power is kept in 'power' and reused when a later M3 turns the
 								// laser back on.
-								if (double.TryParse(laserPower.Substring(1), out power)) {
+								if (double.TryParse(laserPower.Substring(1), NumberStyles.Float, CultureInfo.InvariantCulture, out power)) {
 									if (spindleState) {
 										laserPower = GetM10M11(power);
 										outFile.WriteLine(laserPower);
@@ -736,8 +737,8 @@ namespace Plugins
 									outFile.WriteLine("( !!! Invalid '" + laserPower + "' parameter !!! )");
 								}
 							}
-							// Replace Spindle on/off
-							else if (gl.IndexOf("M5") != -1 || gl.IndexOf("M05") != -1) {
+							// Replace Spindle on/off, also on a line that held a power word
+							if (gl.IndexOf("M5") != -1 || gl.IndexOf("M05") != -1) {
 								if (spindleState) {
 									gl = gl.Replace("M5", "M11").Replace("M05", "M11");
 									laserLastOn = true;
@@ -791,11 +792,11 @@ namespace Plugins
 			}
 
 			// Exactly zero turns the laser off. Any other value is written as the Q parameter
-			// using the current culture's number format.
+			// with a '.' decimal point, as G-code needs.
 			if (power == 0)
 				return "M11";
 
-			return "M10 Q" + power.ToString();
+			return "M10 Q" + power.ToString(CultureInfo.InvariantCulture);
 		}
 		#endregion
 	}

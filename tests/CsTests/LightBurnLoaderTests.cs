@@ -110,6 +110,14 @@ namespace CsTests
                 Assert.Equal(new[] { "( LightBurn 1.0 )", "( [note] )", "M3", "M10 Q50", "G1 X2 F300", "M10 Q10", "G1 X3 ", "M11", "M11", "M5", "M2" }, outLines);
                 HostRun.WaitFor(() => run.Host.Exec.Getgcodefilename().EndsWith("job_UCCNC.nc"));
                 Assert.Contains("STATUS: OK: job_UCCNC.nc", run.Output);
+
+                // the spindle turned on in the same line as a power word
+                string both = Path.Combine(dir, "both.nc"), bothOut = Path.Combine(dir, "both_UCCNC.nc");
+                File.WriteAllLines(both, new[] { "; LightBurn 1.0", "M3 S255", "G1 X2 S127.5", "M5", "M2" });
+                File.Delete(bothOut);
+                run.Host.Command("load " + both);
+                HostRun.WaitFor(() => run.Host.Exec.Getgcodefilename().EndsWith("both_UCCNC.nc"));
+                Assert.Equal(new[] { "( LightBurn 1.0 )", "M3 ", "M10 Q50", "G1 X2 ", "M11", "M11", "M5", "M2" }, File.ReadAllLines(bothOut));
             }
         }
     }
