@@ -2,6 +2,7 @@ Option Explicit On
 Option Strict On
 Option Infer Off
 
+Imports System.Globalization
 Imports System.Text.RegularExpressions
 
 Friend Class LineSplitter
@@ -56,22 +57,22 @@ Friend Class LineSplitter
         End Try
         ' Each parsed axis sets its coordinate and its move flag. An unknown token clears
         ' HasError, but parsing goes on. For example, "X1.5 Y-2" sets axis 1 to 1.5 and axis 2 to
-        ' -2.
+        ' -2. A ',' decimal reads as a '.' one, whatever the culture.
         For Each s In c
-            s = s.Replace(" ", "")
+            s = s.Replace(" ", "").Replace(",", ".")
             Select Case Left(s, 1)
                 Case "A"
-                    If Double.TryParse(Mid(s, 2), sVal) Then Axes.SetAxis(4, sVal, True) Else Console.WriteLine("Cannot parse '" & s & "'") : HasError = False
+                    If Double.TryParse(Mid(s, 2), NumberStyles.Float, CultureInfo.InvariantCulture, sVal) Then Axes.SetAxis(4, sVal, True) Else Console.WriteLine("Cannot parse '" & s & "'") : HasError = False
                 Case "B"
-                    If Double.TryParse(Mid(s, 2), sVal) Then Axes.SetAxis(5, sVal, True) Else Console.WriteLine("Cannot parse '" & s & "'") : HasError = False
+                    If Double.TryParse(Mid(s, 2), NumberStyles.Float, CultureInfo.InvariantCulture, sVal) Then Axes.SetAxis(5, sVal, True) Else Console.WriteLine("Cannot parse '" & s & "'") : HasError = False
                 Case "C"
-                    If Double.TryParse(Mid(s, 2), sVal) Then Axes.SetAxis(6, sVal, True) Else Console.WriteLine("Cannot parse '" & s & "'") : HasError = False
+                    If Double.TryParse(Mid(s, 2), NumberStyles.Float, CultureInfo.InvariantCulture, sVal) Then Axes.SetAxis(6, sVal, True) Else Console.WriteLine("Cannot parse '" & s & "'") : HasError = False
                 Case "X"
-                    If Double.TryParse(Mid(s, 2), sVal) Then Axes.SetAxis(1, sVal, True) Else Console.WriteLine("Cannot parse '" & s & "'") : HasError = False
+                    If Double.TryParse(Mid(s, 2), NumberStyles.Float, CultureInfo.InvariantCulture, sVal) Then Axes.SetAxis(1, sVal, True) Else Console.WriteLine("Cannot parse '" & s & "'") : HasError = False
                 Case "Y"
-                    If Double.TryParse(Mid(s, 2), sVal) Then Axes.SetAxis(2, sVal, True) Else Console.WriteLine("Cannot parse '" & s & "'") : HasError = False
+                    If Double.TryParse(Mid(s, 2), NumberStyles.Float, CultureInfo.InvariantCulture, sVal) Then Axes.SetAxis(2, sVal, True) Else Console.WriteLine("Cannot parse '" & s & "'") : HasError = False
                 Case "Z"
-                    If Double.TryParse(Mid(s, 2), sVal) Then Axes.SetAxis(3, sVal, True) Else Console.WriteLine("Cannot parse '" & s & "'") : HasError = False
+                    If Double.TryParse(Mid(s, 2), NumberStyles.Float, CultureInfo.InvariantCulture, sVal) Then Axes.SetAxis(3, sVal, True) Else Console.WriteLine("Cannot parse '" & s & "'") : HasError = False
                 Case "S"
                     HasSpindle = True
                 Case "@"

@@ -2,6 +2,8 @@ Option Explicit On
 Option Strict On
 Option Infer Off
 
+Imports System.Globalization
+
 ''' <summary>
 ''' Probe parameters for one probing mode. General keeps each value under its own key in section
 ''' Probing. Every other mode packs all fifteen into one comma-joined key named "Set_" plus the mode
@@ -130,13 +132,13 @@ Friend Class ProbeSettings
             RWS.Write("Axis2CountDia", Axis2CountDia)
         Else
             Dim id As String = "Set_" & ProbeMode.ToString
-            ' A value that itself contains a comma adds a field, and Load then skips the whole
-            ' entry. Adding a setting also means changing the count 15 in Load.
-            RWS.Write(id, GageHeight.ToString & "," &
-                          FineDistance.ToString & "," &
-                          Retract.ToString & "," &
-                          FastFeed.ToString & "," &
-                          FineFeed.ToString & "," &
+            ' The numbers are written with a '.' decimal, so no value adds a field. Adding a
+            ' setting also means changing the count 15 in Load.
+            RWS.Write(id, GageHeight.ToString(CultureInfo.InvariantCulture) & "," &
+                          FineDistance.ToString(CultureInfo.InvariantCulture) & "," &
+                          Retract.ToString(CultureInfo.InvariantCulture) & "," &
+                          FastFeed.ToString(CultureInfo.InvariantCulture) & "," &
+                          FineFeed.ToString(CultureInfo.InvariantCulture) & "," &
                           ZeroProbedAxis.ToString & "," &
                           ZeroOnAllOffsets.ToString & "," &
                           SingleProbeMode.ToString & "," &

@@ -70,10 +70,11 @@ Friend Class ReadWriteSettings
 
 
     ''' <summary>
-    ''' Double.TryParse writes 0 on failure, so the default has to be assigned explicitly.
+    ''' Double.TryParse writes 0 on failure, so the default has to be assigned explicitly. The
+    ''' comma-separated entries hold their numbers with a '.' decimal.
     ''' </summary>
     Public Sub TryParse(value As String, ByRef variable As Double, defvalue As Double)
-        If Not Double.TryParse(value, variable) Then variable = defvalue
+        If Not Double.TryParse(value, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, variable) Then variable = defvalue
     End Sub
 
     Public Sub TryParse(value As String, ByRef variable As Integer, defvalue As Integer)

@@ -1,3 +1,4 @@
+Imports System.Globalization
 Imports System.Threading
 Imports System.Windows.Forms
 
@@ -24,8 +25,8 @@ Partial Public Class UCCNCplugin
             ' text is shorter, Mid returns an empty string.
             tmp = Mid(Trim(tmp), 19)
             ' When parsing fails, ver stays 0 and the version check below rejects the host. The
-            ' parse follows the current culture's decimal separator.
-            Double.TryParse(tmp, ver)
+            ' version is written with a '.' whatever the culture.
+            Double.TryParse(tmp, NumberStyles.Float Or NumberStyles.AllowThousands, CultureInfo.InvariantCulture, ver)
 
             '------------------------------Require specific version------------------------------'
             If ver < MinimumVersion Then
@@ -473,20 +474,20 @@ Partial Public Class UCCNCplugin
             SettingsToClass()
 
             ProbeRWS.Write("Mode", ProbeMode)
-            ProbeRWS.Write("Tool", ToolProbeMode.ToString & "," & AxisName(ToolAxis) & "," & ToolP.ToString)
-            ProbeRWS.Write("Simple", AxisName(SimpleAxis) & "," & SimpleP.ToString)
-            ProbeRWS.Write("Angle", AxisName(AnglePAxis) & "," & AngleP.ToString & "," & AxisName(AngleCAxis) & "," & AngleC.ToString)
-            ProbeRWS.Write("Pocket", AxisName(PocketAxis) & "," & PocketP.ToString)
-            ProbeRWS.Write("Outer", AxisName(OuterPAxis) & "," & OuterP.ToString & "," & AxisName(OuterCAxis) & "," & OuterC.ToString)
+            ProbeRWS.Write("Tool", ToolProbeMode.ToString & "," & AxisName(ToolAxis) & "," & ToolP.ToString(CultureInfo.InvariantCulture))
+            ProbeRWS.Write("Simple", AxisName(SimpleAxis) & "," & SimpleP.ToString(CultureInfo.InvariantCulture))
+            ProbeRWS.Write("Angle", AxisName(AnglePAxis) & "," & AngleP.ToString(CultureInfo.InvariantCulture) & "," & AxisName(AngleCAxis) & "," & AngleC.ToString(CultureInfo.InvariantCulture))
+            ProbeRWS.Write("Pocket", AxisName(PocketAxis) & "," & PocketP.ToString(CultureInfo.InvariantCulture))
+            ProbeRWS.Write("Outer", AxisName(OuterPAxis) & "," & OuterP.ToString(CultureInfo.InvariantCulture) & "," & AxisName(OuterCAxis) & "," & OuterC.ToString(CultureInfo.InvariantCulture))
 
-            ProbeRWS.Write("InnerCorner", InnerCornerSelect.ToString & "," & AxisName(InnerCornerAxis1) & "," & InnerCornerP1.ToString & "," & AxisName(InnerCornerAxis2) & "," & InnerCornerP2.ToString)
-            ProbeRWS.Write("OuterCorner", OuterCornerSelect.ToString & "," & AxisName(OuterCornerAxis1) & "," & OuterCornerP1.ToString & "," & AxisName(OuterCornerAxis2) & "," & OuterCornerP2.ToString)
+            ProbeRWS.Write("InnerCorner", InnerCornerSelect.ToString & "," & AxisName(InnerCornerAxis1) & "," & InnerCornerP1.ToString(CultureInfo.InvariantCulture) & "," & AxisName(InnerCornerAxis2) & "," & InnerCornerP2.ToString(CultureInfo.InvariantCulture))
+            ProbeRWS.Write("OuterCorner", OuterCornerSelect.ToString & "," & AxisName(OuterCornerAxis1) & "," & OuterCornerP1.ToString(CultureInfo.InvariantCulture) & "," & AxisName(OuterCornerAxis2) & "," & OuterCornerP2.ToString(CultureInfo.InvariantCulture))
 
-            ProbeRWS.Write("RectInner", AxisName(RectInnerAxis1) & "," & RectInnerP1.ToString & "," & AxisName(RectInnerAxis2) & "," & RectInnerP2.ToString)
-            ProbeRWS.Write("CircleInner", AxisName(CircleInnerAxis1) & "," & CircleInnerP1.ToString & "," & AxisName(CircleInnerAxis2) & "," & CircleInnerP2.ToString)
+            ProbeRWS.Write("RectInner", AxisName(RectInnerAxis1) & "," & RectInnerP1.ToString(CultureInfo.InvariantCulture) & "," & AxisName(RectInnerAxis2) & "," & RectInnerP2.ToString(CultureInfo.InvariantCulture))
+            ProbeRWS.Write("CircleInner", AxisName(CircleInnerAxis1) & "," & CircleInnerP1.ToString(CultureInfo.InvariantCulture) & "," & AxisName(CircleInnerAxis2) & "," & CircleInnerP2.ToString(CultureInfo.InvariantCulture))
 
-            ProbeRWS.Write("RectOuter", AxisName(RectOuterAxis1) & "," & RectOuterP1.ToString & "," & AxisName(RectOuterAxis2) & "," & RectOuterP2.ToString & "," & AxisName(RectOuterAxisC) & "," & RectOuterC.ToString)
-            ProbeRWS.Write("CircleOuter", AxisName(CircleOuterAxis1) & "," & CircleOuterP1.ToString & "," & AxisName(CircleOuterAxis2) & "," & CircleOuterP2.ToString & "," & AxisName(CircleOuterAxisC) & "," & CircleOuterC.ToString)
+            ProbeRWS.Write("RectOuter", AxisName(RectOuterAxis1) & "," & RectOuterP1.ToString(CultureInfo.InvariantCulture) & "," & AxisName(RectOuterAxis2) & "," & RectOuterP2.ToString(CultureInfo.InvariantCulture) & "," & AxisName(RectOuterAxisC) & "," & RectOuterC.ToString(CultureInfo.InvariantCulture))
+            ProbeRWS.Write("CircleOuter", AxisName(CircleOuterAxis1) & "," & CircleOuterP1.ToString(CultureInfo.InvariantCulture) & "," & AxisName(CircleOuterAxis2) & "," & CircleOuterP2.ToString(CultureInfo.InvariantCulture) & "," & AxisName(CircleOuterAxisC) & "," & CircleOuterC.ToString(CultureInfo.InvariantCulture))
 
             For X As Integer = 0 To 11
                 PSet(X).Save()
@@ -508,7 +509,7 @@ Partial Public Class UCCNCplugin
             ProbeRWS.Write("LimitTraverseSpeed", LimitTraverseSpeed)
             ProbeRWS.Write("TraverseSpeedLimit", TraverseSpeedLimit)
 
-            ProbeRWS.Write("Blower", BlowMode.ToString & "," & BlowTime.ToString & "," & BlowType.ToString)
+            ProbeRWS.Write("Blower", BlowMode.ToString & "," & BlowTime.ToString(CultureInfo.InvariantCulture) & "," & BlowType.ToString)
             ProbeRWS.Write("BlowerPort", BlowPort)
             ProbeRWS.Write("BlowerPin", BlowPin)
             ProbeRWS.Write("BlowerActiveLow", BlowActiveLow)
@@ -519,9 +520,9 @@ Partial Public Class UCCNCplugin
             ' "MobileProbePos".
             temp = MobileProbeCoords.IsSaved.ToString & "," & MobileProbeCoords.Plane.ToString
             For x As Integer = 1 To 6
-                temp = temp & "," & MobileProbeCoords.Move(x).ToString & "," & MobileProbeCoords.Coord(x).ToString
+                temp = temp & "," & MobileProbeCoords.Move(x).ToString & "," & MobileProbeCoords.Coord(x).ToString(CultureInfo.InvariantCulture)
             Next
-            temp = temp & "," & MobileRefBase.ToString & "," & MobileWpReferenced.ToString & "," & MobileWpOffset.ToString
+            temp = temp & "," & MobileRefBase.ToString(CultureInfo.InvariantCulture) & "," & MobileWpReferenced.ToString & "," & MobileWpOffset.ToString(CultureInfo.InvariantCulture)
             ' When SaveMobileProbePos is off, nothing is written and any earlier record stays in
             ' storage. LoadParameters ignores that record because IsSaved is masked by the same
             ' option.
@@ -529,9 +530,9 @@ Partial Public Class UCCNCplugin
 
             temp = FixedProbeCoords.IsSaved.ToString & "," & FixedProbeCoords.Plane.ToString
             For x As Integer = 1 To 6
-                temp = temp & "," & FixedProbeCoords.Move(x).ToString & "," & FixedProbeCoords.Coord(x).ToString
+                temp = temp & "," & FixedProbeCoords.Move(x).ToString & "," & FixedProbeCoords.Coord(x).ToString(CultureInfo.InvariantCulture)
             Next
-            temp = temp & "," & FixedRefBase.ToString & "," & FixedWpReferenced.ToString & "," & FixedWpOffset.ToString
+            temp = temp & "," & FixedRefBase.ToString(CultureInfo.InvariantCulture) & "," & FixedWpReferenced.ToString & "," & FixedWpOffset.ToString(CultureInfo.InvariantCulture)
             ' The fixed position record is written on every save, whether or not IsSaved is True.
             ProbeRWS.Write("FixedProbePos", temp)
         Catch ex As Exception

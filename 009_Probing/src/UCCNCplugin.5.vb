@@ -17,13 +17,14 @@ Partial Public Class UCCNCplugin
 
         '''Check probe modes, start
         If Not CheckSystemState(Modals) Then Exit Sub
-        If Not CheckParameters() Then Exit Sub
+        ' CheckSystemState has left G0 active, so a later refusal restores the captured modes too.
+        If Not CheckParameters() Then GoTo RestoreModals
         ' Probe moves run in absolute distance mode with units-per-minute feed. The caller's modes
         ' come back only through the final CodeSync.
-        If Not CodeSync("G90 G94") Then Exit Sub
+        If Not CodeSync("G90 G94") Then GoTo RestoreModals
         ' Tool probing refuses to start unless every axis is referenced. The other modes only get
         ' the "not homed" warning below.
-        If ProbeMode = PMode.Tool AndAlso Not CheckAllReferenced() Then Exit Sub
+        If ProbeMode = PMode.Tool AndAlso Not CheckAllReferenced() Then GoTo RestoreModals
 
         '''Check probe modes, end
 
@@ -68,6 +69,7 @@ Partial Public Class UCCNCplugin
         ' This runs whether the probe routine succeeded or not, because the Probe* subs only
         ' report and return. Motion mode, distance mode, feed mode and feed all come from the
         ' values captured at the start.
+RestoreModals:
         CodeSync(Modals.MotionMode & " " & Modals.DistMode & " " & Modals.FeedModeStr & " F" & startfeed.ToString("F4"))
     End Sub
 
@@ -808,7 +810,8 @@ Partial Public Class UCCNCplugin
 
         End If
 
-        DebugInfoStat("Workpiece referenced successfully.")
+        ' Only a reference that was made is reported; the touch probe mode makes none.
+        If (ToolProbeMode = 2 AndAlso MobileWpReferenced) OrElse (ToolProbeMode = 3 AndAlso FixedWpReferenced) Then DebugInfoStat("Workpiece referenced successfully.")
     End Sub
 
 #End Region

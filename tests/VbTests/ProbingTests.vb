@@ -87,6 +87,24 @@ Public Class ProbingTests
       Press(run, 801)
       Assert.Equal("0", Field(run, 2706))
     End Using
+    ' the same under a culture with a ',' decimal
+    Dim comma As New Globalization.CultureInfo("de-DE")
+    Using run As New HostRun("probing-comma")
+      run.Host.OnUI(Sub()
+                      Threading.Thread.CurrentThread.CurrentCulture = comma
+                      run.Host.Start(Dll)
+                    End Sub)
+      Press(run, 876, 802)
+      SetFields(run, 2706, "2,5")
+    End Using
+    Using run As New HostRun("probing-comma", False)
+      Assert.StartsWith("0,2.5,", run.Host.Exec.Readkey("Probing", "Set_Simple", ""))
+      run.Host.OnUI(Sub()
+                      Threading.Thread.CurrentThread.CurrentCulture = comma
+                      run.Host.Start(Dll)
+                    End Sub)
+      Assert.Equal("2,5", Field(run, 2706))
+    End Using
   End Sub
 
   <Fact>
@@ -157,6 +175,12 @@ Public Class ProbingTests
   Public Sub ToolsAreProbedWithTheTouchMobileAndFixedProbe()
     Using run = Start("probing-tools", "code G0 G53 X0 Y0 Z20", "surface Z 5", "check 1 1", "check 10 1", "check 19 1", "led 56 1", "led 57 1", "led 58 1")
       SetFields(run, 2701, "-30")
+      ' not homed: refused, and the motion mode is given back
+      run.Host.Command("led 58 0")
+      run.Host.Command("code G1")
+      Until(run, Sub() Press(run, 821), "STATUS: The machine was not yet homed!")
+      HostRun.WaitFor(Function() Field(run, 877).StartsWith("G1|"))
+      run.Host.Command("led 58 1")
       Press(run, 851)
       Assert.Contains("G10 L2 P1 Z5.000000", StartProbe(run))
 
@@ -274,6 +298,8 @@ Public Class ProbingTests
       Assert.Equal(True, Inform(run, "DEBUG:ON"))
       run.Host.PressButton(167, True)
       Threading.Thread.Sleep(100)
+      Assert.Equal(True, Inform(run, "MOVETO:Z12,5"))
+      Assert.Equal("12.5", Field(run, 873))
       Assert.Equal(True, Inform(run, "MOVETO:Z10"))
       Assert.Equal("10", Field(run, 873))
       Assert.Equal(True, Inform(run, "DEBUG:OFF"))
