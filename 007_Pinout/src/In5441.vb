@@ -111,9 +111,8 @@ Friend Class In5441
     End Function
 
     Friend Overrides Sub SetPinColor(ByVal ptr As Integer, ByVal color As Color)
-        ' Only pins 1 to 21 accept a colour, and 22 to 27 are logged as out of range. The colour
-        ' goes on the label background, not the LED.
-        If ptr > 0 And ptr < 22 Then
+        ' The colour goes on the label background, not the LED.
+        If ptr > 0 And ptr < 28 Then
             Info(ptr - 1).BackColor = color
         Else
             Console.WriteLine("Pinout: SetPinColor - index (" & ptr.ToString() & ") out of range")

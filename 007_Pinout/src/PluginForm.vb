@@ -120,7 +120,7 @@ Partial Friend Class PluginForm
             System.Threading.Thread.Sleep(10)
         End While
         MustClose = True
-        Me.Close()
+        Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
     End Sub
 
     '''

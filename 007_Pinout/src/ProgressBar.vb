@@ -57,6 +57,8 @@ Public Class ProgressBar
                 value = 1
             End If
             dMax = value
+            ' Clamps the value to the new maximum and refreshes the label.
+            Me.Value = dCurrent
             Invalidate()
         End Set
     End Property
@@ -68,6 +70,7 @@ Public Class ProgressBar
         Set(ByVal value As Boolean)
             bShowPercent = value
             Label1.Visible = bShowPercent
+            Me.Value = dCurrent
         End Set
     End Property
 
@@ -88,6 +91,7 @@ Public Class ProgressBar
     End Sub
     Private Sub ProgressBar_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SizeChanged
         SetLabelLocation()
+        Invalidate()
     End Sub
     Private Sub SetLabelLocation()
         Select Case BorderStyle
