@@ -210,8 +210,8 @@ Friend Class AlphaForm
 
     ''' <summary>
     ''' Runs on a separate thread. It stops the plugin loop, polls every 10 ms until the loop
-    ''' reports it has finished, then closes again with MustClose set, so the settings branch of
-    ''' FormClosing runs.
+    ''' reports it has finished, then closes again on the form's own thread with MustClose set, so
+    ''' the settings branch of FormClosing runs.
     ''' </summary>
     Sub Closeform() ' Bezarja az ablakot
         PluginMain.LoopStop = True
@@ -219,7 +219,7 @@ Friend Class AlphaForm
             System.Threading.Thread.Sleep(10)
         Loop
         MustClose = True
-        Me.Close()
+        Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
     End Sub
 
     ''' <summary>

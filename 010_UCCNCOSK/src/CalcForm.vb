@@ -160,7 +160,7 @@ Partial Class CalcForm
         Loop
 
         MustClose = True
-        Me.Close()
+        Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
 
     End Sub
 

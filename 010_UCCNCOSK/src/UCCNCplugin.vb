@@ -302,8 +302,9 @@ Public Class UCCNCplugin
             ' rest as the version.
             Dim UCCNCVerStr As String = Mid(Trim(UC.Getfield(True, 902)), 19)
             Dim UCCNCVer As Double
-            ' If parsing fails the value stays 0, which counts as too old.
-            Double.TryParse(UCCNCVerStr, UCCNCVer)
+            ' If parsing fails the value stays 0, which counts as too old. The version is written
+            ' with a '.' whatever the culture.
+            Double.TryParse(UCCNCVerStr, Globalization.NumberStyles.Float Or Globalization.NumberStyles.AllowThousands, Globalization.CultureInfo.InvariantCulture, UCCNCVer)
             If UCCNCVer < MinimumVersion Then
                 Me.DebugInfoStat("*** requires UCCNC " & MinimumVersion.ToString & " or later")
                 DebugInfoStat("*** This version of " & _pluginname & " plugin")
