@@ -369,6 +369,7 @@ Friend Class Signals
             End If
             For i As Integer = 0 To _size
                 If _Enable(i) Then
+                  Try
                     PinData = UCP.MyDevice.PinInfo(_Port(i), _Pin(i))
                     sig = UC.GetLED(PinData.LED)
 
@@ -493,6 +494,10 @@ Friend Class Signals
                     If _LED(i) > 0 Then
                         UC.SetLED(IIf(_Invert(i), Not _Active(i), _Active(i)), _LED(i))
                     End If
+                  Catch ex As Exception
+                    ' A failing signal is logged and the signals after it are still handled.
+                    UCP.DebugInfo(Timestamp & " " & _Description(i) & ": " & ex.Message)
+                  End Try
                 End If
             Next
 
