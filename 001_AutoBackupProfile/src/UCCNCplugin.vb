@@ -205,11 +205,11 @@ Public Class UCCNCplugin
     ' check UCCNC version
 
     Try
-      ' Text from the 19th character on is parsed; if parsing fails the version stays 0 and counts
-      ' as too old.
+      ' Text from the 19th character on is parsed, with a '.' whatever the culture; if parsing
+      ' fails the version stays 0 and counts as too old.
       Dim UCCNCversion As String = Mid(Trim(UC.Getfield(True, 902)), 19)
       Dim UCCNCversionNum As Double
-      Double.TryParse(UCCNCversion, UCCNCversionNum)
+      Double.TryParse(UCCNCversion, Globalization.NumberStyles.Float Or Globalization.NumberStyles.AllowThousands, Globalization.CultureInfo.InvariantCulture, UCCNCversionNum)
       If UCCNCversionNum < MinimumVersion Then
         DebugInfoStat("*** requires UCCNC " + MinimumVersion.ToString + " or later")
         DebugInfoStat("*** This version of " + _pluginname + " plugin")
