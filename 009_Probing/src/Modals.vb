@@ -218,9 +218,10 @@ Friend Class Modals
         For ZZ = 1 To UBound(modes)
             parapos = 0
             ' Starts at the second character so the leading letter is not tested. The code ends at
-            ' the first non-digit, so "G43H12" splits into "G43" and "H12".
+            ' the first character that is neither a digit nor a '.', so "G43H12" splits into "G43"
+            ' and "H12", and "G61.1" stays whole.
             For tno = 2 To (modes(ZZ).Length)
-                If Not IsNumeric(Mid(modes(ZZ), tno, 1)) Then parapos = tno : Exit For
+                If Not IsNumeric(Mid(modes(ZZ), tno, 1)) AndAlso Mid(modes(ZZ), tno, 1) <> "." Then parapos = tno : Exit For
             Next
             ' All characters after the first are digits, so the whole token is the code and there
             ' is no parameter.
