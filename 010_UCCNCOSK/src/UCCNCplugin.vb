@@ -287,7 +287,7 @@ Public Class UCCNCplugin
         Dim result As String = ""
         i = InStr(str, vbCrLf)
         Do While i > 0
-            result &= header & Left(str, i - 1)
+            result &= header & Left(str, i - 1) & vbCrLf
             str = Mid(str, i + 2)
             i = InStr(str, vbCrLf)
         Loop
