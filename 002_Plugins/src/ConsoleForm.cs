@@ -219,7 +219,7 @@ namespace Plugins
             if (this.loaded) return;
             this.loaded = true;
             // Turns off the cross-thread check for every control in the process, not only this
-            // form. This lets the writer add items from other threads.
+            // form. The writer itself hands text from other threads to this form's thread (Write).
             Control.CheckForIllegalCrossThreadCalls = false;
             this.ConsoleWrite = new ConsoleWriter();
             this.ConsoleBox.Location = new Point(0, 0);
