@@ -121,7 +121,7 @@ namespace Plugins
             mustclose = true;
 
             // Close the form on its own thread, calls PluginForm_FormClosing again, mustclose above = true
-            BeginInvoke(new MethodInvoker(Close));
+            if (IsHandleCreated) BeginInvoke(new MethodInvoker(Close)); else Close();
         }
 
 

@@ -120,7 +120,7 @@ Partial Friend Class PluginForm
             System.Threading.Thread.Sleep(10)
         End While
         MustClose = True
-        Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
+        If Me.IsHandleCreated Then Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close)) Else Me.Close()
     End Sub
 
     '''

@@ -219,7 +219,7 @@ Friend Class AlphaForm
             System.Threading.Thread.Sleep(10)
         Loop
         MustClose = True
-        Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
+        If Me.IsHandleCreated Then Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close)) Else Me.Close()
     End Sub
 
     ''' <summary>

@@ -160,7 +160,7 @@ Partial Class CalcForm
         Loop
 
         MustClose = True
-        Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
+        If Me.IsHandleCreated Then Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close)) Else Me.Close()
 
     End Sub
 
