@@ -178,8 +178,8 @@ Public Class ProbingTests
       ' not homed: refused, and the motion mode is given back
       run.Host.Command("led 58 0")
       run.Host.Command("code G1")
-      Until(run, Sub() Press(run, 821), "STATUS: The machine was not yet homed!")
-      HostRun.WaitFor(Function() Field(run, 877).StartsWith("G1|"))
+      Assert.Contains("STATUS: The machine was not yet homed!", StartProbe(run))
+      Assert.StartsWith("G1|", Field(run, 877))
       run.Host.Command("led 58 1")
       Press(run, 851)
       Assert.Contains("G10 L2 P1 Z5.000000", StartProbe(run))
