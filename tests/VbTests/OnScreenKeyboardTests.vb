@@ -283,6 +283,12 @@ Public Class OnScreenKeyboardTests
                          Return 0
                        End Function)
       HostRun.WaitFor(Function() Input(f) = "qA42")
+      ' letter mode 2: the ampersand function key types one &
+      Typed(f, "")
+      PressKey(f, 56)
+      PressKey(f, 56)
+      PressKey(f, 27)
+      Assert.Equal("&", Input(f))
       PressKey(f, 12)
       Closed(run, f)
     End Using
