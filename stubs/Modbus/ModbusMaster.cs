@@ -1,4 +1,4 @@
-// Stand-in for the Modbus client library that 006_Modbus was written against, which no registry
+// Stand-in for the Modbus client library that the Modbus part was written against, which no registry
 // here serves: a small Modbus master of our own, written from the part's callers, over TCP (MBAP
 // framing) and over a serial port (RTU with CRC16, ASCII with LRC), with the eight function codes
 // the part uses, exception replies, a timeout and retries.
