@@ -230,22 +230,19 @@ Public Class UCCNCplugin
 
   Private Function PluginMessage(ByVal msg As String) As Object
     Try
-      Dim sr As String = msg
-      Dim possep As Integer = InStr(sr, ":")
-      Dim sr_i As Integer = -1
-      Dim handled As Boolean = False
+      Dim possep As Integer = InStr(msg, ":")
       Dim command As String = ""
       Dim parameter As String = ""
       Dim parameters() As String = {}
       Dim hasparams As Boolean = possep > 0
 
       If hasparams Then
-        command = Left(sr, possep - 1).Trim
+        command = Left(msg, possep - 1).Trim
         ' Only the first colon splits, so "BACKUP:C:\p.pro" gives the path "C:\p.pro".
-        parameter = Mid(sr, possep + 1).Trim
+        parameter = Mid(msg, possep + 1).Trim
         parameters = parameter.Split(",")
       Else
-        command = sr.Trim
+        command = msg.Trim
       End If
 
       ' Commands match regardless of case. Unknown commands, and DEBUG with any other parameter,
@@ -321,7 +318,7 @@ Public Class UCCNCplugin
       Dim TheDate As System.DateTime = System.DateTime.Now
       ' Month, day, hour, minute and second are padded to two digits so every stamp has the same
       ' width and sorts by time.
-      Dim tname As String = "-" + TheDate.Year.ToString + tos(TheDate.Month) + tos(TheDate.Day) + "-" + tos(TheDate.Hour) + tos(TheDate.Minute) + tos(TheDate.Second)
+      Dim tname As String = "-" + TheDate.Year.ToString + TwoDigits(TheDate.Month) + TwoDigits(TheDate.Day) + "-" + TwoDigits(TheDate.Hour) + TwoDigits(TheDate.Minute) + TwoDigits(TheDate.Second)
 
       Dim aname As String = System.IO.Path.GetFileNameWithoutExtension(source)
       Dim aext As String = System.IO.Path.GetExtension(source)
@@ -366,7 +363,7 @@ Public Class UCCNCplugin
   ''' <summary>
   ''' Pads to two digits: 7 gives "07", 12 stays "12".
   ''' </summary>
-  Private Function tos(ByVal num As Integer) As String
+  Private Function TwoDigits(ByVal num As Integer) As String
     Return Right("0" + num.ToString, 2)
   End Function
 

@@ -8,13 +8,11 @@ Module rPath
   Public Function GetRelativePath(ByVal base As String, ByVal absolute As String) As String
     Const MAX_PATH As Int32 = 260
     Dim Rel As New StringBuilder(MAX_PATH)
-    Dim ret As String
 
     ' Both paths are treated as folders; a result starting with ".\" is what GetAbsolutePath
     ' expands again.
     PathRelativePathTo(Rel, base, FileAttributes.Directory, absolute, FileAttributes.Directory)
-    ret = Rel.ToString
-    Return ret
+    Return Rel.ToString
   End Function
 
   Public Function GetAbsolutePath(ByVal base As String, ByVal path As String) As String
