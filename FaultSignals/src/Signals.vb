@@ -325,8 +325,8 @@ Friend Class Signals
             Dim CheckReset As Boolean = False
             Dim CheckStop As Boolean = False
 
-            Dim DoResetNow As Boolean = False
-            Dim DoStopNow As Boolean = False
+            Dim Armed As Boolean = False
+            Dim ArmingEdge As Boolean = False
             Dim sig As Boolean = False
             Dim Changed As Boolean = False
             Dim Info As Boolean = False
@@ -379,20 +379,19 @@ Friend Class Signals
 
                     'Set internal appropriate flags for specific signal
                     Select Case _Action(i)
-                        ' DoResetNow means the signal is armed and may act. DoStopNow marks the
-                        ' arming edge that restarts the start delay.
+                        ' ArmingEdge restarts the start delay.
                         Case Actions.DoReset, Actions.DoWarning
-                            DoResetNow = ResetOff
-                            DoStopNow = NewDataReset
+                            Armed = ResetOff
+                            ArmingEdge = NewDataReset
                         Case Actions.DoStop
-                            DoResetNow = RunActive
-                            DoStopNow = NewDataStop
+                            Armed = RunActive
+                            ArmingEdge = NewDataStop
                         Case Actions.DoSetLED
-                            DoResetNow = False
-                            DoStopNow = False
+                            Armed = False
+                            ArmingEdge = False
                     End Select
 
-                    If DoStopNow Then
+                    If ArmingEdge Then
                         ' The start delay blanks the signal after arming. Clearing _Handled lets
                         ' it act again.
                         _StartCnt(i) = _StartDelay(i)
@@ -443,7 +442,7 @@ Friend Class Signals
                                     'Start counter is cleared AND action counter is cleared
                                     'Signal indicates error
 
-                                    If DoResetNow Then
+                                    If Armed Then
                                         Select Case _Action(i)
                                             Case Actions.DoWarning
                                                 DoWarning = True
@@ -473,7 +472,7 @@ Friend Class Signals
 
                     '_____________________________________________________________________________________________________________________________
                     'Activation add-string
-                    If DoResetNow And _Active(i) Then
+                    If Armed And _Active(i) Then
 
                         Select Case _Action(i)
                             Case Actions.DoWarning

@@ -293,12 +293,9 @@ Public Class UCCNCplugin
     Private Function PluginMessage(ByVal msg As String) As Object
 
         Try
-            Dim message As String = msg
             ' Commands look like "NAME:PARAM". Both parts are upper-cased and trimmed, so "debug:
             ' on" works. Without a colon the parameter stays empty.
-            Dim co As Integer = InStr(message, ":")
-            Dim p As Integer = -1
-            Dim found As Boolean = False
+            Dim co As Integer = InStr(msg, ":")
 
             Dim function_name As String = ""
             Dim function_par As String = ""
@@ -306,11 +303,11 @@ Public Class UCCNCplugin
             Dim OK As Boolean = co > 0
 
             If OK Then
-                function_name = Left(message, co - 1).ToUpper.Trim
-                function_par = Mid(message, co + 1).ToUpper.Trim
-                function_par_array = function_par.Split(Chr(44))
+                function_name = Left(msg, co - 1).ToUpper.Trim
+                function_par = Mid(msg, co + 1).ToUpper.Trim
+                function_par_array = function_par.Split(","c)
             Else
-                function_name = message.ToUpper.Trim
+                function_name = msg.ToUpper.Trim
             End If
 
             Select Case function_name
