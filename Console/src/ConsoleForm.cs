@@ -61,9 +61,9 @@ namespace Plugins
             {
                 // A failure while enumerating, for example from items added on another thread, is
                 // swallowed. The text gathered up to that point is still copied.
-                foreach (object obj2 in this.ConsoleBox.Items)
+                foreach (object item in this.ConsoleBox.Items)
                 {
-                    text = text + obj2.ToString() + Environment.NewLine;
+                    text = text + item.ToString() + Environment.NewLine;
                 }
             }
             catch (Exception)
@@ -104,9 +104,9 @@ namespace Plugins
                 }
                 // Only the bold flag is kept. Italic, underline and strikeout chosen in the dialog
                 // are dropped, and the size is read as pixels, not points.
-                Font font = new Font(this.fontDialog1.Font.FontFamily.Name.ToString(), this.fontDialog1.Font.Size, style, GraphicsUnit.Pixel);
+                Font font = new Font(this.fontDialog1.Font.FontFamily.Name, this.fontDialog1.Font.Size, style, GraphicsUnit.Pixel);
                 this.ConsoleBox.Font = font;
-                this.UC.Writekey("Console", "FontFamily", font.FontFamily.Name.ToString());
+                this.UC.Writekey("Console", "FontFamily", font.FontFamily.Name);
                 this.UC.Writekey("Console", "FontSize", font.Size.ToString());
                 this.UC.Writekey("Console", "FontBold", font.Bold.ToString());
             }
@@ -126,35 +126,35 @@ namespace Plugins
             this.Macrocompileerrors = new CheckBox();
             base.SuspendLayout();
             this.ConsoleBox.BackColor = Color.Black;
-            this.ConsoleBox.Font = new Font("Courier New", 12f, FontStyle.Regular, GraphicsUnit.Point, 0xee);
+            this.ConsoleBox.Font = new Font("Courier New", 12f, FontStyle.Regular, GraphicsUnit.Point, 238);
             this.ConsoleBox.ForeColor = Color.White;
             this.ConsoleBox.FormattingEnabled = true;
-            this.ConsoleBox.ItemHeight = 0x12;
+            this.ConsoleBox.ItemHeight = 18;
             this.ConsoleBox.Location = new Point(0, 0);
             this.ConsoleBox.Name = "ConsoleBox";
-            this.ConsoleBox.Size = new Size(0x22a, 220);
+            this.ConsoleBox.Size = new Size(554, 220);
             this.ConsoleBox.TabIndex = 0;
             this.Topmost_checkbox.AutoSize = true;
             this.Topmost_checkbox.Checked = true;
             this.Topmost_checkbox.CheckState = CheckState.Checked;
-            this.Topmost_checkbox.Location = new Point(5, 0xeb);
+            this.Topmost_checkbox.Location = new Point(5, 235);
             this.Topmost_checkbox.Name = "Topmost_checkbox";
-            this.Topmost_checkbox.Size = new Size(0x43, 0x11);
+            this.Topmost_checkbox.Size = new Size(67, 17);
             this.Topmost_checkbox.TabIndex = 1;
             this.Topmost_checkbox.Text = "Topmost";
             this.Topmost_checkbox.UseVisualStyleBackColor = true;
             this.Topmost_checkbox.CheckStateChanged += new EventHandler(this.Topmost_CheckStateChanged);
             this.Topmost_checkbox.CheckedChanged += new EventHandler(this.Topmost_CheckedChanged);
-            this.Clearbutton.Location = new Point(0x1df, 0xe7);
+            this.Clearbutton.Location = new Point(479, 231);
             this.Clearbutton.Name = "Clearbutton";
-            this.Clearbutton.Size = new Size(0x4b, 0x17);
+            this.Clearbutton.Size = new Size(75, 23);
             this.Clearbutton.TabIndex = 2;
             this.Clearbutton.Text = "Clear";
             this.Clearbutton.UseVisualStyleBackColor = true;
             this.Clearbutton.Click += new EventHandler(this.Clearbutton_Click);
-            this.Fontbutton.Location = new Point(0x188, 0xe7);
+            this.Fontbutton.Location = new Point(392, 231);
             this.Fontbutton.Name = "Fontbutton";
-            this.Fontbutton.Size = new Size(0x4b, 0x17);
+            this.Fontbutton.Size = new Size(75, 23);
             this.Fontbutton.TabIndex = 3;
             this.Fontbutton.Text = "Font";
             this.Fontbutton.UseVisualStyleBackColor = true;
@@ -162,24 +162,24 @@ namespace Plugins
             this.timer1.Enabled = true;
             this.timer1.Interval = 50;
             this.timer1.Tick += new EventHandler(this.timer1_Tick);
-            this.Copytoclipbutton.Location = new Point(0x110, 0xe7);
+            this.Copytoclipbutton.Location = new Point(272, 231);
             this.Copytoclipbutton.Name = "Copytoclipbutton";
-            this.Copytoclipbutton.Size = new Size(0x6c, 0x17);
+            this.Copytoclipbutton.Size = new Size(108, 23);
             this.Copytoclipbutton.TabIndex = 5;
             this.Copytoclipbutton.Text = "Copy to clipboard";
             this.Copytoclipbutton.UseVisualStyleBackColor = true;
             this.Copytoclipbutton.Click += new EventHandler(this.Copytoclipbutton_Click);
             this.Macrocompileerrors.AutoSize = true;
-            this.Macrocompileerrors.Location = new Point(0x4e, 0xea);
+            this.Macrocompileerrors.Location = new Point(78, 234);
             this.Macrocompileerrors.Name = "Macrocompileerrors";
-            this.Macrocompileerrors.Size = new Size(0xa4, 0x11);
+            this.Macrocompileerrors.Size = new Size(164, 17);
             this.Macrocompileerrors.TabIndex = 6;
             this.Macrocompileerrors.Text = "Show macro compile error file";
             this.Macrocompileerrors.UseVisualStyleBackColor = true;
             this.Macrocompileerrors.CheckedChanged += new EventHandler(this.Macrocompileerrors_CheckedChanged);
             base.AutoScaleDimensions = new SizeF(6f, 13f);
             base.AutoScaleMode = AutoScaleMode.Font;
-            base.ClientSize = new Size(0x22b, 0x100);
+            base.ClientSize = new Size(555, 256);
             base.Controls.Add(this.Macrocompileerrors);
             base.Controls.Add(this.Copytoclipbutton);
             base.Controls.Add(this.Fontbutton);
@@ -361,12 +361,12 @@ namespace Plugins
             this.ConsoleBox.Location = new Point(0, 0);
             this.ConsoleBox.Size = new Size(base.ClientSize.Width, base.ClientSize.Height - (this.Clearbutton.Height + 3));
             this.Clearbutton.Location = new Point(base.ClientSize.Width - (this.Clearbutton.Width + 3), base.ClientSize.Height - (this.Clearbutton.Height + 3));
-            // Buttons are laid out right to left from the Clear button, with 13 px and then 23 px
-            // (0x17) of accumulated gaps.
+            // Buttons are laid out right to left from the Clear button, with 13 px and then 23 px of
+            // accumulated gaps.
             this.Fontbutton.Location = new Point(base.ClientSize.Width - ((this.Clearbutton.Width + this.Fontbutton.Width) + 13), base.ClientSize.Height - (this.Fontbutton.Height + 3));
             this.Topmost_checkbox.Location = new Point(5, base.ClientSize.Height - this.Clearbutton.Height);
-            this.Macrocompileerrors.Location = new Point(0x4e, base.ClientSize.Height - this.Clearbutton.Height);
-            this.Copytoclipbutton.Location = new Point(base.ClientSize.Width - (((this.Clearbutton.Width + this.Fontbutton.Width) + this.Copytoclipbutton.Width) + 0x17), base.ClientSize.Height - (this.Copytoclipbutton.Height + 3));
+            this.Macrocompileerrors.Location = new Point(78, base.ClientSize.Height - this.Clearbutton.Height);
+            this.Copytoclipbutton.Location = new Point(base.ClientSize.Width - (((this.Clearbutton.Width + this.Fontbutton.Width) + this.Copytoclipbutton.Width) + 23), base.ClientSize.Height - (this.Copytoclipbutton.Height + 3));
         }
 
         private void timer1_Tick(object sender, EventArgs e)

@@ -32,7 +32,7 @@ namespace Plugins
 
         #endregion
 
-        #region Constructor
+        #region Properties
         public override Encoding Encoding
         {
             get { return System.Text.Encoding.UTF8; }

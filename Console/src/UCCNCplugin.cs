@@ -426,22 +426,21 @@ namespace Plugins
         {
             try
             {
-                string test = msg;
-                int p = test.IndexOf(":");
+                int p = msg.IndexOf(":");
                 string Function = "";
                 string ParamStr = "";
                 string[] Params = new string[] { };
                 bool HasParam = false;
                 if (p >= 0)
                 {
-                    Function = test.Substring(0, p).Trim();
-                    ParamStr = test.Substring(p + 1).Trim();
+                    Function = msg.Substring(0, p).Trim();
+                    ParamStr = msg.Substring(p + 1).Trim();
                     Params = ParamStr.Split(',');
                     HasParam = true;
                 }
                 else
                 {
-                    Function = test.Trim();
+                    Function = msg.Trim();
                 }
                 switch (Function.ToUpper())
                 {
@@ -629,8 +628,8 @@ namespace Plugins
             // lines. It is printed above and below the banner.
             int i = rect.Length - 1;
             int w = rect[i].Length;
-            string s2 = UC.Getfield(true, 902);
-            string s1 = "Startup: " + Application.ExecutablePath;
+            string versionLine = UC.Getfield(true, 902);
+            string startupLine = "Startup: " + Application.ExecutablePath;
 
             string[] args = System.Environment.GetCommandLineArgs();
             for (int j = 1; j < args.Length; j++)
@@ -638,27 +637,27 @@ namespace Plugins
                 // Arguments containing spaces are quoted again so the printed startup line can be
                 // read as a command line.
                 if (args[j].IndexOf(' ') != -1) { args[j] = "\"" + args[j] + "\""; }
-                s1 += " " + args[j];
+                startupLine += " " + args[j];
             }
-            string s5 = UC.Getfield(true, 900).Replace(":", ": ");
+            string profileLine = UC.Getfield(true, 900).Replace(":", ": ");
 
-            string s6 = UC.Getfield(true, 907);
-            string s7 = UC.Getfield(true, 901);
-            string s8 = UC.Getfield(true, 906);
+            string deviceLine = UC.Getfield(true, 907);
+            string licenceLine = UC.Getfield(true, 901);
+            string modeLine = UC.Getfield(true, 906);
 
-            string s9 = UC.Readkey("Generalsettings", "MacroProfileName", "");
-            if (s9 != "") { s5 += " - Macro profile: " + s9; }
+            string macroProfile = UC.Readkey("Generalsettings", "MacroProfileName", "");
+            if (macroProfile != "") { profileLine += " - Macro profile: " + macroProfile; }
 
             List<string> lines = new List<string>();
 
-            lines.Add(s2);
-            lines.Add(s1);
-            lines.Add(s6 + " - " + s8);
-            lines.Add(s5);
+            lines.Add(versionLine);
+            lines.Add(startupLine);
+            lines.Add(deviceLine + " - " + modeLine);
+            lines.Add(profileLine);
             // The licence line is left out when field 901 holds only its label.
-            if (s7 != "Licensed to: ")
+            if (licenceLine != "Licensed to: ")
             {
-                lines.Add(s7);
+                lines.Add(licenceLine);
             }
             lines.Add("Max. #var: " + UC.GetMaxVar().ToString() + " - Max. LED: " + UC.GetMaxLED().ToString());
 
