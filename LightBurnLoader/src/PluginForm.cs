@@ -40,8 +40,8 @@ namespace Plugins
         private System.Windows.Forms.NumericUpDown nudMinimumPower;
         private System.Windows.Forms.CheckBox cbPluginButton;
         private System.Windows.Forms.NumericUpDown nudPluginButtonNumber;
-        private System.Windows.Forms.Button button1;
-        private System.Windows.Forms.Button button2;
+        private System.Windows.Forms.Button btnSaveSettings;
+        private System.Windows.Forms.Button btnLoadFile;
 
 
         public PluginForm(UCCNCplugin Pluginmain)
@@ -351,8 +351,8 @@ namespace Plugins
             this.nudMinimumPower = new System.Windows.Forms.NumericUpDown();
             this.cbPluginButton = new System.Windows.Forms.CheckBox();
             this.nudPluginButtonNumber = new System.Windows.Forms.NumericUpDown();
-            this.button1 = new System.Windows.Forms.Button();
-            this.button2 = new System.Windows.Forms.Button();
+            this.btnSaveSettings = new System.Windows.Forms.Button();
+            this.btnLoadFile = new System.Windows.Forms.Button();
             ((System.ComponentModel.ISupportInitialize)(this.nudScaleMin)).BeginInit();
             ((System.ComponentModel.ISupportInitialize)(this.nudScaleMax)).BeginInit();
             ((System.ComponentModel.ISupportInitialize)(this.nudMinimumPower)).BeginInit();
@@ -455,33 +455,33 @@ namespace Plugins
             this.nudPluginButtonNumber.TextAlign = System.Windows.Forms.HorizontalAlignment.Center;
             this.nudPluginButtonNumber.ValueChanged += new System.EventHandler(this.nudPluginButtonNumber_ValueChanged);
             // 
-            // button1
+            // btnSaveSettings
             // 
-            this.button1.Location = new System.Drawing.Point(172, 131);
-            this.button1.Name = "button1";
-            this.button1.Size = new System.Drawing.Size(120, 23);
-            this.button1.TabIndex = 9;
-            this.button1.Text = "Save settings";
-            this.button1.UseVisualStyleBackColor = true;
-            this.button1.Click += new System.EventHandler(this.button1_Click);
+            this.btnSaveSettings.Location = new System.Drawing.Point(172, 131);
+            this.btnSaveSettings.Name = "btnSaveSettings";
+            this.btnSaveSettings.Size = new System.Drawing.Size(120, 23);
+            this.btnSaveSettings.TabIndex = 9;
+            this.btnSaveSettings.Text = "Save settings";
+            this.btnSaveSettings.UseVisualStyleBackColor = true;
+            this.btnSaveSettings.Click += new System.EventHandler(this.button1_Click);
             // 
-            // button2
+            // btnLoadFile
             // 
-            this.button2.Location = new System.Drawing.Point(12, 131);
-            this.button2.Name = "button2";
-            this.button2.Size = new System.Drawing.Size(120, 23);
-            this.button2.TabIndex = 8;
-            this.button2.Text = "Load and convert file";
-            this.button2.UseVisualStyleBackColor = true;
-            this.button2.Click += new System.EventHandler(this.button2_Click);
+            this.btnLoadFile.Location = new System.Drawing.Point(12, 131);
+            this.btnLoadFile.Name = "btnLoadFile";
+            this.btnLoadFile.Size = new System.Drawing.Size(120, 23);
+            this.btnLoadFile.TabIndex = 8;
+            this.btnLoadFile.Text = "Load and convert file";
+            this.btnLoadFile.UseVisualStyleBackColor = true;
+            this.btnLoadFile.Click += new System.EventHandler(this.button2_Click);
             // 
             // PluginForm
             // 
             this.AutoScaleDimensions = new System.Drawing.SizeF(6F, 13F);
             this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
             this.ClientSize = new System.Drawing.Size(304, 201);
-            this.Controls.Add(this.button2);
-            this.Controls.Add(this.button1);
+            this.Controls.Add(this.btnLoadFile);
+            this.Controls.Add(this.btnSaveSettings);
             this.Controls.Add(this.nudPluginButtonNumber);
             this.Controls.Add(this.cbPluginButton);
             this.Controls.Add(this.nudMinimumPower);

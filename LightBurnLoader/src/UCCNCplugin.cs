@@ -426,30 +426,28 @@ namespace Plugins
 
 		#endregion
 
-		#region PluginMesage
+		#region PluginMessage
 
 		private object PluginMessage(string msg)
 		{
-			string paramstr;
 			int n;
 			string func, paramStr;
 			string[] paramArr;
 			bool hasParam;
 
 			try {
-				paramstr = msg;
-				n = paramstr.IndexOf(":");
+				n = msg.IndexOf(":");
 				func = "";
 				paramStr = "";
 				paramArr = new string[0];
 				hasParam = (n >= 0);
 				if (hasParam) {
-					func = paramstr.Substring(0, n).Trim();
-					paramStr = paramstr.Substring(n + 1).Trim();
+					func = msg.Substring(0, n).Trim();
+					paramStr = msg.Substring(n + 1).Trim();
 					paramArr = paramStr.Split(new char[] { ',' });
 				}
 				else {
-					func = paramstr.Trim();
+					func = msg.Trim();
 				}
 
 				switch (func.ToUpper()) {
@@ -623,7 +621,7 @@ namespace Plugins
 			int x, y;
 			// The window position is stored as "x,y". The default "0" has a single part, so
 			// windowPos keeps its initial value.
-			str = UC.Readkey(_section, "WindowPos", (0).ToString());
+			str = UC.Readkey(_section, "WindowPos", "0");
 			string[] wpos = str.Split(new char[] { ',' });
 			if (wpos.Length == 2
 				&& int.TryParse(wpos[0], out x)
@@ -646,12 +644,12 @@ namespace Plugins
 		
 		internal void BrowseAndLoadGCode()
 		{
-			OpenFileDialog loadFileDialog0 = new OpenFileDialog();
-			loadFileDialog0.Title = "LightBurn Loader v" + _verstr + " - Select LightBurn file";
+			OpenFileDialog loadFileDialog = new OpenFileDialog();
+			loadFileDialog.Title = "LightBurn Loader v" + _verstr + " - Select LightBurn file";
 
-			if (loadFileDialog0.ShowDialog() != DialogResult.Cancel) {
+			if (loadFileDialog.ShowDialog() != DialogResult.Cancel) {
 				try {
-					LoadGCode(loadFileDialog0.FileName);
+					LoadGCode(loadFileDialog.FileName);
 				} catch (Exception ex) {
 					DebugTry(ex.Message);
 					DebugTry(ex.StackTrace);
@@ -684,7 +682,7 @@ namespace Plugins
 			bool repeat;
 			string laserPower;
 			bool spindleState = false;
-			bool laserLastOn = false;
+			bool laserSwitchedOff = false;
 			bool laserTurnedOn = false;
 
 			// The output file is always written next to the source with "_UCCNC" before the
@@ -741,14 +739,14 @@ namespace Plugins
 							if (gl.IndexOf("M5") != -1 || gl.IndexOf("M05") != -1) {
 								if (spindleState) {
 									gl = gl.Replace("M5", "M11").Replace("M05", "M11");
-									laserLastOn = true;
+									laserSwitchedOff = true;
 								}
 							}
 							else if ((gl.IndexOf("M3") != -1 || gl.IndexOf("M03") != -1) && gl.IndexOf("M30") == -1) {
-								if (spindleState && laserLastOn != false) {
+								if (spindleState && laserSwitchedOff) {
 									laserPower = GetM10M11(power);
 									gl = gl.Replace("M3", laserPower).Replace("M03", laserPower);
-									laserLastOn = false;
+									laserSwitchedOff = false;
 									laserTurnedOn = (laserPower != "M11");
 								}
 								else
@@ -769,7 +767,7 @@ namespace Plugins
 			}
 			finally {
 				if (outFile != null)
-					((IDisposable)outFile).Dispose();
+					outFile.Dispose();
 			}
 
 			UC.AddStatusmessage("OK: " + newFileName);

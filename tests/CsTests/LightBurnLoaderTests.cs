@@ -57,7 +57,7 @@ namespace CsTests
                 Form f = run.FindForm("LightBurn Loader");
                 Assert.True(run.OnUI(() => ((CheckBox)run.Find(f, "cbAutoConvert")).Checked));
                 Assert.Equal(12m, run.OnUI(() => ((NumericUpDown)run.Find(f, "nudMinimumPower")).Value));
-                run.OnUI(() => { ((CheckBox)run.Find(f, "cbScalePower")).Checked = true; ((Button)run.Find(f, "button1")).PerformClick(); return 0; });
+                run.OnUI(() => { ((CheckBox)run.Find(f, "cbScalePower")).Checked = true; ((Button)run.Find(f, "btnSaveSettings")).PerformClick(); return 0; });
                 string[] keys = { "AutoConvert", "SetMinimumPower", "MinimumPower", "EnableScalePower", "ScaleMin", "ScaleMax", "EnablePluginButton", "PluginButtonNumber", "WindowPos" };
                 Assert.All(keys, k => Assert.NotEqual("missing", run.Host.Exec.Readkey("LightBurnLoader", k, "missing")));
                 Assert.Equal("True", run.Host.Exec.Readkey("LightBurnLoader", "EnableScalePower", ""));
