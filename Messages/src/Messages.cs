@@ -444,21 +444,20 @@ namespace Plugins
         {
             try
             {
-                string msgstr = msg;
-                int pos = msgstr.IndexOf(":");
+                int pos = msg.IndexOf(":");
                 string Function = "";
                 string Param = "";
                 string[] Params = new string[0];
                 bool HasParam = (pos >= 0);
                 if (HasParam)
                 {
-                    Function = msgstr.Substring(0, pos).Trim();
-                    Param = msgstr.Substring(pos + 1).Trim();
+                    Function = msg.Substring(0, pos).Trim();
+                    Param = msg.Substring(pos + 1).Trim();
                     Params = Param.Split(',');
                 }
                 else
                 {
-                    Function = msgstr.Trim();
+                    Function = msg.Trim();
                 }
 
                 switch (Function.ToUpper())
