@@ -349,7 +349,7 @@ Class SmallViewForm
         End If
     End Sub
 
-    Private Sub Form1_LocationChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.LocationChanged
+    Private Sub SmallViewForm_LocationChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.LocationChanged
         ' it is much easier and quicker to handle closing the Context menu
         ' here than in the main application
         cmsMenu.Close()
