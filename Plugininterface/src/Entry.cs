@@ -53,39 +53,39 @@ namespace Plugininterface
         /// </summary>
         public bool Get_event(String pluginfilename,Executer exec)
         {
-        	bool e=false;
+        	bool found=false;
         	// exec is stored before anything can fail, so the host callbacks on this object work
         	// even when loading returns false.
         	this.exec=exec;
-        	Pluginproperties t=new Pluginproperties();
+        	Pluginproperties properties=new Pluginproperties();
         	System.Reflection.Assembly asm=null;
         	try
         	{
         		asm = System.Reflection.Assembly.LoadFile(System.Windows.Forms.Application.StartupPath+"/Plugins/"+pluginfilename);
-	        	System.Type[] a=asm.GetExportedTypes();
-	        	foreach (Type b in a)
+	        	System.Type[] types=asm.GetExportedTypes();
+	        	foreach (Type type in types)
 	        	{
 	        		// The match is on the short type name only, so the namespace does not matter.
 	        		// If several exported types share that name, each one is instantiated and the
 	        		// last one found stays in Plugproperties.
-	        		if(b.Name == "UCCNCplugin")
+	        		if(type.Name == "UCCNCplugin")
 	        		{
-	        			Plugproperties.plugintype=b;
+	        			Plugproperties.plugintype=type;
 	        			// Needs a public parameterless constructor, or Activator throws and the
 	        			// method returns false.
-	        			Plugproperties.plugininstance= Activator.CreateInstance(b);
-	        			e=true;
+	        			Plugproperties.plugininstance= Activator.CreateInstance(type);
+	        			found=true;
 	        			// The add-on gets an empty Pluginproperties and must return a
-	        			// Pluginproperties. If it returns another type, t becomes null, the next
-	        			// line throws, and the method returns false even though e was already set.
-	        			var q=Plugproperties.plugintype.InvokeMember("Getproperties_event",System.Reflection.BindingFlags.InvokeMethod, null, Plugproperties.plugininstance, new object[]{t});
-	        			t=q as Pluginproperties;
-	        			Plugproperties.pluginname=t.pluginname;
-	        			Plugproperties.pluginversion=t.pluginversion;
-	        			Plugproperties.author=t.author;
+	        			// Pluginproperties. If it returns another type, properties becomes null, the next
+	        			// line throws, and the method returns false even though found was already set.
+	        			var result=Plugproperties.plugintype.InvokeMember("Getproperties_event",System.Reflection.BindingFlags.InvokeMethod, null, Plugproperties.plugininstance, new object[]{properties});
+	        			properties=result as Pluginproperties;
+	        			Plugproperties.pluginname=properties.pluginname;
+	        			Plugproperties.pluginversion=properties.pluginversion;
+	        			Plugproperties.author=properties.author;
 	        		}
 	        	}
-	        	return(e);
+	        	return(found);
         	}
         	catch(Exception)
         	{
@@ -1198,34 +1198,34 @@ namespace Plugininterface
 		/// </summary>
 		public List<Functionproperties> Getbuttonsdescriptions()
 		{
-			List<UCCNC.Functionproperties> d=exec.Getbuttonsdescriptions();
-			List<Functionproperties> ii=new List<Functionproperties>();
-			for(int o=0;o<d.Count;o++)
+			List<UCCNC.Functionproperties> hostlist=exec.Getbuttonsdescriptions();
+			List<Functionproperties> list=new List<Functionproperties>();
+			for(int i=0;i<hostlist.Count;i++)
 			{
-				Functionproperties s=new Functionproperties();
-				s.functioncode=d[o].functioncode;
-				s.functiondescription=d[o].functiondescription;
-				s.functionname=d[o].functionname;
-				ii.Add(s);
+				Functionproperties item=new Functionproperties();
+				item.functioncode=hostlist[i].functioncode;
+				item.functiondescription=hostlist[i].functiondescription;
+				item.functionname=hostlist[i].functionname;
+				list.Add(item);
 			}
-			return(ii);
+			return(list);
 		}
 		/// <summary>
 		/// Same conversion as Getbuttonsdescriptions, applied to the LED descriptions.
 		/// </summary>
 		public List<Functionproperties> GetLEDsdescriptions()
 		{
-			List<UCCNC.Functionproperties> d=exec.GetLEDsdescriptions();
-			List<Functionproperties> ii=new List<Functionproperties>();
-			for(int o=0;o<d.Count;o++)
+			List<UCCNC.Functionproperties> hostlist=exec.GetLEDsdescriptions();
+			List<Functionproperties> list=new List<Functionproperties>();
+			for(int i=0;i<hostlist.Count;i++)
 			{
-				Functionproperties s=new Functionproperties();
-				s.functioncode=d[o].functioncode;
-				s.functiondescription=d[o].functiondescription;
-				s.functionname=d[o].functionname;
-				ii.Add(s);
+				Functionproperties item=new Functionproperties();
+				item.functioncode=hostlist[i].functioncode;
+				item.functiondescription=hostlist[i].functiondescription;
+				item.functionname=hostlist[i].functionname;
+				list.Add(item);
 			}
-			return(ii);
+			return(list);
 		} 
 		/// <summary>
 		/// Hidden from IntelliSense by EditorBrowsable, but still public and callable. The same
