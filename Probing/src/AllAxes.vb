@@ -167,19 +167,19 @@ Friend Class AllAxes
 
     Public Overloads Function ToString(ShowMovesOnly As Boolean) As String
 
-        Dim sDummy As String = ""
+        Dim sMoves As String = ""
 
         If ShowMovesOnly Then
-            If _move(0) Then sDummy = sDummy & ", X" & _coords(0).ToString("F6")
-            If _move(1) Then sDummy = sDummy & ", Y" & _coords(1).ToString("F6")
-            If _move(2) Then sDummy = sDummy & ", Z" & _coords(2).ToString("F6")
-            If _move(3) Then sDummy = sDummy & ", A" & _coords(3).ToString("F6")
-            If _move(4) Then sDummy = sDummy & ", B" & _coords(4).ToString("F6")
-            If _move(5) Then sDummy = sDummy & ", C" & _coords(5).ToString("F6")
+            If _move(0) Then sMoves = sMoves & ", X" & _coords(0).ToString("F6")
+            If _move(1) Then sMoves = sMoves & ", Y" & _coords(1).ToString("F6")
+            If _move(2) Then sMoves = sMoves & ", Z" & _coords(2).ToString("F6")
+            If _move(3) Then sMoves = sMoves & ", A" & _coords(3).ToString("F6")
+            If _move(4) Then sMoves = sMoves & ", B" & _coords(4).ToString("F6")
+            If _move(5) Then sMoves = sMoves & ", C" & _coords(5).ToString("F6")
             ' This drops the leading ", ". For example, only Y moving gives "Y1.000000", and no
             ' moving axis gives an empty string.
-            If sDummy <> "" Then sDummy = Mid(sDummy, 3)
-            Return sDummy
+            If sMoves <> "" Then sMoves = Mid(sMoves, 3)
+            Return sMoves
         Else
             Return "X" & _coords(0).ToString("F6") & ", Y" & _coords(1).ToString("F6") & ", Z" & _coords(2).ToString("F6") & ", A" & _coords(3).ToString("F6") & ", B" & _coords(4).ToString("F6") & ", C" & _coords(5).ToString("F6")
         End If

@@ -196,8 +196,8 @@ Friend Class Modals
 
         Dim parapos As Integer
         Dim code As String
-        Dim tno As Integer
-        Dim ZZ As Integer
+        Dim charpos As Integer
+        Dim i As Integer
 
 
 
@@ -215,27 +215,27 @@ Friend Class Modals
         _RetMode = ""
         _TLOToolNum = 0
 
-        For ZZ = 1 To UBound(modes)
+        For i = 1 To UBound(modes)
             parapos = 0
             ' Starts at the second character so the leading letter is not tested. The code ends at
             ' the first character that is neither a digit nor a '.', so "G43H12" splits into "G43"
             ' and "H12", and "G61.1" stays whole.
-            For tno = 2 To (modes(ZZ).Length)
-                If Not IsNumeric(Mid(modes(ZZ), tno, 1)) AndAlso Mid(modes(ZZ), tno, 1) <> "." Then parapos = tno : Exit For
+            For charpos = 2 To (modes(i).Length)
+                If Not IsNumeric(Mid(modes(i), charpos, 1)) AndAlso Mid(modes(i), charpos, 1) <> "." Then parapos = charpos : Exit For
             Next
             ' All characters after the first are digits, so the whole token is the code and there
             ' is no parameter.
             If parapos = 0 Then
-                paras(ZZ) = ""
+                paras(i) = ""
             Else
-                paras(ZZ) = Mid(modes(ZZ), parapos)
-                modes(ZZ) = Left(modes(ZZ), parapos - 1)
+                paras(i) = Mid(modes(i), parapos)
+                modes(i) = Left(modes(i), parapos - 1)
             End If
         Next
         _Motion = modes(0)
         ' If a group appears twice in the string, the later code wins.
-        For ZZ = 1 To UBound(modes)
-            code = modes(ZZ).ToUpper
+        For i = 1 To UBound(modes)
+            code = modes(i).ToUpper
             Select Case code
                 Case "G17", "G18", "G19"
                     _Plane = code
@@ -249,7 +249,7 @@ Friend Class Modals
                     Else
                         ' Skips the parameter letter, so "H12" gives 12. A failed parse leaves the
                         ' tool number at 0.
-                        Integer.TryParse(Mid(paras(ZZ), 2), _TLOToolNum)
+                        Integer.TryParse(Mid(paras(i), 2), _TLOToolNum)
                     End If
                 Case "G50", "G51"
                     _Scale = code
@@ -264,7 +264,7 @@ Friend Class Modals
                         Dim rotB As Double
                         Dim rotR As Double
                         UCP.UC.GetRotate(rotA, rotB, rotR)
-                        paras(ZZ) = "A" & rotA.ToString("F6") & "B" & rotB.ToString("F6") & "R" & rotR.ToString("F6")
+                        paras(i) = "A" & rotA.ToString("F6") & "B" & rotB.ToString("F6") & "R" & rotR.ToString("F6")
                     End If
                 Case "G90", "G91"
                     _DistMode = code

@@ -6,8 +6,6 @@ Imports Plugininterface
 
 Partial Public Class UCCNCplugin
 
-#Region "Misc methods temp 3"
-
 #Region "Internal log"
 
     ''' <summary>
@@ -51,8 +49,6 @@ Partial Public Class UCCNCplugin
         _internal_log.Add(dtstr & atilCnt.ToString("X2") & " " & str)
         atilLastDTStr = dtstr
     End Sub
-
-#End Region
 
 #End Region
 
@@ -173,7 +169,7 @@ Partial Public Class UCCNCplugin
 
 #Region "Manage LEDs"
     Private Sub ManageLEDs()
-        Dim newlproken = UC.GetLED(_ProbingLED)
+        Dim newprobing = UC.GetLED(_ProbingLED)
         Dim newmachinecoords = UC.GetLED(_MachineCoordsLED)
         ' Results are redrawn whenever the machine-coordinates LED toggles.
         If newmachinecoords <> LastMachLED Then
@@ -182,9 +178,9 @@ Partial Public Class UCCNCplugin
         End If
         ' The error LED is cleared when probing starts. When probing ends, it lights if the
         ' probed-OK LED is off.
-        If newlproken <> LastProbing Then
-            LastProbing = newlproken
-            If newlproken Then
+        If newprobing <> LastProbing Then
+            LastProbing = newprobing
+            If newprobing Then
                 UC.SetLED(False, ProbeErrorLED)
             Else
                 UC.SetLED(Not UC.GetLED(_ProbedOKLED), ProbeErrorLED)

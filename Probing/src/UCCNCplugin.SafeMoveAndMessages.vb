@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 
 Partial Public Class UCCNCplugin
 
-#Region "Move accross the table"
+#Region "Move across the table"
 
     ''' <summary>
     ''' Retracts along the axis perpendicular to the active plane, then moves the in-plane axes,
@@ -394,7 +394,7 @@ Partial Public Class UCCNCplugin
 
 #End Region
 
-#Region "Auxilary Name / Axis translate"
+#Region "Auxiliary Name / Axis translate"
 
     Friend Function AxisFromName(ByVal sAxis As String) As Integer
         ' 1-based position; 0 when the name is empty or not found.
