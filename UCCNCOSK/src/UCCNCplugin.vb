@@ -167,11 +167,11 @@ Public Class UCCNCplugin
     Sub Textfieldclick_event(ByVal labelnumber As Integer, ByVal Ismainscreen As Boolean)
         If PluginEnabled = False Then Exit Sub
         Dim MDI As Boolean = False
-        Dim STR As Boolean = False
+        Dim IsText As Boolean = False
         ' Main-screen label 216 always opens the text keypad, and label 1000 opens it in MDI mode.
-        If Ismainscreen And labelnumber = 216 Then STR = True
+        If Ismainscreen And labelnumber = 216 Then IsText = True
         If Ismainscreen And labelnumber = 1000 Then
-            STR = True
+            IsText = True
             MDI = True
         End If
         ' The commas around both sides make only whole numbers match, so "1" does not match in
@@ -179,11 +179,11 @@ Public Class UCCNCplugin
         ' and 1000 as well.
         If InStr("," & IgnoreFields & ",", "," & labelnumber.ToString & ",") > 0 Then Exit Sub
         If InStr("," & TextFields & ",", "," & labelnumber.ToString & ",") > 0 Then
-            STR = True
+            IsText = True
         End If
         ' A label in MDIFields gets MDI mode even if it is also listed in TextFields.
         If InStr("," & MDIFields & ",", "," & labelnumber.ToString & ",") > 0 Then
-            STR = True
+            IsText = True
             MDI = True
         End If
         CurrentField = labelnumber
@@ -194,7 +194,7 @@ Public Class UCCNCplugin
         Else
             CurrentText = UC.Getfield(CurrentAS3, CurrentField).Trim
         End If
-        If STR Then
+        If IsText Then
             Dim AlphaForm As New AlphaForm(Me)
             AlphaForm.InputText = CurrentText
             AlphaForm.IsMDI = MDI
