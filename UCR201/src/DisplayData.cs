@@ -22,7 +22,7 @@ namespace Plugins
         public double MPGSpeedMultiplier;
         public int SafetyButtonMode, SafetyButtonAction, SafetyButtonLED = -1;
         public int F1Macro, F2Macro, F3Macro, F4Macro, F5Macro;
-        public int ProbeBUttonMode, AxisButtonMode, MPGButtonMode;
+        public int ProbeButtonMode, AxisButtonMode, MPGButtonMode;
 
         // Link state
         public bool PLoad;

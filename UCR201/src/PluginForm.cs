@@ -47,7 +47,7 @@ namespace Plugins
             Add("F4Macro", "F4 macro", 0, 99999, 0, LCD.F4Macro, v => LCD.F4Macro = (int)v);
             Add("F5Macro", "F5 macro", 0, 99999, 0, LCD.F5Macro, v => LCD.F5Macro = (int)v);
             Add("EnableStopRewind", "Stop rewind", 0, 1, 0, LCD.EnableStopRewind ? 1 : 0, v => LCD.EnableStopRewind = v == 1);
-            Add("ProbeButtonMode", "Probe button mode", 0, 99, 0, LCD.ProbeBUttonMode, v => LCD.ProbeBUttonMode = (int)v);
+            Add("ProbeButtonMode", "Probe button mode", 0, 99, 0, LCD.ProbeButtonMode, v => LCD.ProbeButtonMode = (int)v);
             Add("AxisButtonMode", "Axis button mode", 0, 1, 0, LCD.AxisButtonMode, v => LCD.AxisButtonMode = (int)v);
             Add("MPGButtonMode", "MPG button mode", 0, 2, 0, LCD.MPGButtonMode, v => LCD.MPGButtonMode = (int)v);
             int y = 38 + row * 28;

@@ -380,7 +380,7 @@ namespace Plugins
 
             /** Probe jack **/
             tmp = UC.Readkey("UCR201", "ProbeButtonMode", "0");
-            LCD.ProbeBUttonMode = Convert.ToInt32(tmp);
+            LCD.ProbeButtonMode = Convert.ToInt32(tmp);
 
             /** Axis button mode **/
             tmp = UC.Readkey("UCR201", "AxisButtonMode", "0");
@@ -522,7 +522,7 @@ namespace Plugins
             UC.Writekey("UCR201", "EnableStopRewind", tmp);
 
             /* Probe jack */
-            tmp = LCD.ProbeBUttonMode.ToString();
+            tmp = LCD.ProbeButtonMode.ToString();
             UC.Writekey("UCR201", "ProbeButtonMode", tmp);
 
             /* Axis button mode */
