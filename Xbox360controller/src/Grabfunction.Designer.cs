@@ -16,7 +16,7 @@ namespace Plugins
         private void InitializeComponent()
         {
             System.ComponentModel.ComponentResourceManager resources = new System.ComponentModel.ComponentResourceManager(typeof(Grabfunction));
-            this.listView1 = new System.Windows.Forms.ListView();
+            this.lvFunctions = new System.Windows.Forms.ListView();
             this.columnfunctioncode = new System.Windows.Forms.ColumnHeader();
             this.columnfunctionname = new System.Windows.Forms.ColumnHeader();
             this.columnfunctiondescription = new System.Windows.Forms.ColumnHeader();
@@ -24,25 +24,25 @@ namespace Plugins
             this.OKbutton = new System.Windows.Forms.Button();
             this.SuspendLayout();
             // 
-            // listView1
+            // lvFunctions
             // 
-            this.listView1.AllowColumnReorder = true;
-            this.listView1.Columns.AddRange(new System.Windows.Forms.ColumnHeader[] {
+            this.lvFunctions.AllowColumnReorder = true;
+            this.lvFunctions.Columns.AddRange(new System.Windows.Forms.ColumnHeader[] {
             this.columnfunctioncode,
             this.columnfunctionname,
             this.columnfunctiondescription});
-            this.listView1.Font = new System.Drawing.Font("Microsoft Sans Serif", 9F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(238)));
-            this.listView1.FullRowSelect = true;
-            this.listView1.GridLines = true;
-            this.listView1.HideSelection = false;
-            this.listView1.Location = new System.Drawing.Point(0, 0);
-            this.listView1.MultiSelect = false;
-            this.listView1.Name = "listView1";
-            this.listView1.Size = new System.Drawing.Size(570, 203);
-            this.listView1.Sorting = System.Windows.Forms.SortOrder.Ascending;
-            this.listView1.TabIndex = 1;
-            this.listView1.UseCompatibleStateImageBehavior = false;
-            this.listView1.View = System.Windows.Forms.View.Details;
+            this.lvFunctions.Font = new System.Drawing.Font("Microsoft Sans Serif", 9F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(238)));
+            this.lvFunctions.FullRowSelect = true;
+            this.lvFunctions.GridLines = true;
+            this.lvFunctions.HideSelection = false;
+            this.lvFunctions.Location = new System.Drawing.Point(0, 0);
+            this.lvFunctions.MultiSelect = false;
+            this.lvFunctions.Name = "lvFunctions";
+            this.lvFunctions.Size = new System.Drawing.Size(570, 203);
+            this.lvFunctions.Sorting = System.Windows.Forms.SortOrder.Ascending;
+            this.lvFunctions.TabIndex = 1;
+            this.lvFunctions.UseCompatibleStateImageBehavior = false;
+            this.lvFunctions.View = System.Windows.Forms.View.Details;
             // 
             // columnfunctioncode
             // 
@@ -88,7 +88,7 @@ namespace Plugins
             this.ClientSize = new System.Drawing.Size(570, 262);
             this.Controls.Add(this.Cancelbutton);
             this.Controls.Add(this.OKbutton);
-            this.Controls.Add(this.listView1);
+            this.Controls.Add(this.lvFunctions);
             this.Icon = ((System.Drawing.Icon)(resources.GetObject("$this.Icon")));
             this.Name = "Grabfunction";
             this.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen;
@@ -97,7 +97,7 @@ namespace Plugins
             this.ResumeLayout(false);
         }
 
-        private System.Windows.Forms.ListView listView1;
+        private System.Windows.Forms.ListView lvFunctions;
         private System.Windows.Forms.ColumnHeader columnfunctioncode;
         private System.Windows.Forms.ColumnHeader columnfunctionname;
         private System.Windows.Forms.ColumnHeader columnfunctiondescription;

@@ -28,19 +28,19 @@ namespace Plugins
             Selectfunctionrowbycodenumber(originalkey);
             if (founditem)
             {
-                listView1.Items[rownum].Selected = true;
-                this.listView1.Select();
-                this.listView1.EnsureVisible(rownum);
-                this.listView1.Select();
+                lvFunctions.Items[rownum].Selected = true;
+                this.lvFunctions.Select();
+                this.lvFunctions.EnsureVisible(rownum);
+                this.lvFunctions.Select();
             }
             else
             {
                 // With no match, the first row is selected instead. This needs at least one row,
                 // so an empty function list throws here.
-                listView1.Items[0].Selected = true;
-                this.listView1.Select();
-                this.listView1.EnsureVisible(0);
-                this.listView1.Select();
+                lvFunctions.Items[0].Selected = true;
+                this.lvFunctions.Select();
+                this.lvFunctions.EnsureVisible(0);
+                this.lvFunctions.Select();
             }
         }
 
@@ -51,7 +51,7 @@ namespace Plugins
                 string[] row = new string[] { Convert.ToString(Pluginmain.buttonsdetails[i].functioncode), Pluginmain.buttonsdetails[i].functionname, Pluginmain.buttonsdetails[i].functiondescription };
                 ListViewItem item = new ListViewItem(row);
                 try { 
-                listView1.Items.Add(item); 
+                lvFunctions.Items.Add(item); 
                 }
                 catch(Exception){}
             }
@@ -67,12 +67,11 @@ namespace Plugins
             string keycodestr = Convert.ToString(functionnumber);
             rownum = 0;
             founditem = false;                  
-            foreach (ListViewItem item in listView1.Items)
+            foreach (ListViewItem item in lvFunctions.Items)
             {
-                ListViewItem.ListViewSubItem temp = item.SubItems[0];
                 // The first column holds the code as a decimal string, built with the same
                 // Convert.ToString as in Fillwithfunctions.
-                if (temp.Text == keycodestr)
+                if (item.SubItems[0].Text == keycodestr)
                 {
                     founditem = true;
                     break;
@@ -86,7 +85,7 @@ namespace Plugins
             try
             {
                 // With no selection or non-numeric text, the result is 0.
-                return Convert.ToInt32(listView1.SelectedItems[0].Text.ToString());
+                return Convert.ToInt32(lvFunctions.SelectedItems[0].Text);
             }
             catch (Exception)
             {

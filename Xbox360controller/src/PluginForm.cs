@@ -19,7 +19,7 @@ namespace Plugins
 
         private UCCNCplugin Pluginmain;
         public int grabbedkey = 0;
-        public Label label41;
+        public Label lblConnection;
         public Panel LED0, LED1, LED2, LED3, LED4, LED5, LED6, LED7, LED8, LED9, LED10, LED11, LED12, LED13, LED14, LED15;
         private Label[] downlabels = new Label[16];
         private Label[] uplabels = new Label[16];
@@ -41,11 +41,11 @@ namespace Plugins
             this.FormBorderStyle = FormBorderStyle.FixedSingle;
             this.MaximizeBox = false;
             this.ClientSize = new Size(520, 40 + 16 * 26);
-            this.label41 = new Label();
-            this.label41.Name = "label41";
-            this.label41.Location = new Point(12, 10);
-            this.label41.Size = new Size(300, 20);
-            this.Controls.Add(this.label41);
+            this.lblConnection = new Label();
+            this.lblConnection.Name = "lblConnection";
+            this.lblConnection.Location = new Point(12, 10);
+            this.lblConnection.Size = new Size(300, 20);
+            this.Controls.Add(this.lblConnection);
             Panel[] leds = new Panel[16];
             for (int i = 0; i < 16; i++)
             {

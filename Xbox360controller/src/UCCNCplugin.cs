@@ -215,7 +215,7 @@ namespace Plugins
                             // Each slot has its own try, so a failing function call does not stop
                             // the remaining slots. Press and release cannot both be 1 for one slot
                             // in the same pass.
-                            for (int i = 0; i < 16; i++)
+                            for (int i = 0; i < buttonnumbers; i++)
                             {
                                 try
                                 {
@@ -263,8 +263,8 @@ namespace Plugins
                 {
                     if (!myform.IsDisposed)
                     {
-                        myform.label41.ForeColor = Color.Red;
-                        myform.label41.Text = "Gamepad is not connected";
+                        myform.lblConnection.ForeColor = Color.Red;
+                        myform.lblConnection.Text = "Gamepad is not connected";
                     }
                 }
             }
@@ -279,8 +279,8 @@ namespace Plugins
                 {
                     if (!myform.IsDisposed)
                     {
-                        myform.label41.ForeColor = Color.Green;
-                        myform.label41.Text = "Gamepad is connected";
+                        myform.lblConnection.ForeColor = Color.Green;
+                        myform.lblConnection.Text = "Gamepad is connected";
                     }
                 }
             }

@@ -18,7 +18,7 @@ namespace CsTests
             {
                 run.Host.Start(Dll);
                 Form f = run.WaitForm("Xbox360 controller");
-                HostRun.WaitFor(() => run.OnUI(() => run.Find(f, "label41").Text) == "Gamepad is not connected");
+                HostRun.WaitFor(() => run.OnUI(() => run.Find(f, "lblConnection").Text) == "Gamepad is not connected");
                 HostRun.WaitFor(() => !(bool)run.PluginField(Dll, "loopworking"));
                 run.OnUI(() => { f.Close(); return 0; });
                 run.Host.Command("show " + Dll);
@@ -39,7 +39,7 @@ namespace CsTests
                 Form f = run.WaitForm("Xbox360 controller");
                 f.BeginInvoke(new Action(() => ((Button)run.Find(f, "Setdown3")).PerformClick()));
                 Form grab = run.WaitForm("Grabfunction");
-                ListView list = (ListView)run.Find(grab, "listView1");
+                ListView list = (ListView)run.Find(grab, "lvFunctions");
                 Assert.Equal(run.Host.Exec.Getbuttonsdescriptions().Count, run.OnUI(() => list.Items.Count));
                 Assert.Equal("513", run.OnUI(() => list.SelectedItems[0].Text));
                 run.OnUI(() =>
