@@ -300,12 +300,12 @@ namespace Plugins
 
         #region Buttons
 
-        private void button2_Click(object sender, EventArgs e)
+        private void btnLoadFile_Click(object sender, EventArgs e)
         {
             UCP.BrowseAndLoadGCode();
         }
 
-        private void button1_Click(object sender, EventArgs e)
+        private void btnSaveSettings_Click(object sender, EventArgs e)
         {
             UCP.SaveSettings();
         }
@@ -463,7 +463,7 @@ namespace Plugins
             this.btnSaveSettings.TabIndex = 9;
             this.btnSaveSettings.Text = "Save settings";
             this.btnSaveSettings.UseVisualStyleBackColor = true;
-            this.btnSaveSettings.Click += new System.EventHandler(this.button1_Click);
+            this.btnSaveSettings.Click += new System.EventHandler(this.btnSaveSettings_Click);
             // 
             // btnLoadFile
             // 
@@ -473,7 +473,7 @@ namespace Plugins
             this.btnLoadFile.TabIndex = 8;
             this.btnLoadFile.Text = "Load and convert file";
             this.btnLoadFile.UseVisualStyleBackColor = true;
-            this.btnLoadFile.Click += new System.EventHandler(this.button2_Click);
+            this.btnLoadFile.Click += new System.EventHandler(this.btnLoadFile_Click);
             // 
             // PluginForm
             // 
