@@ -76,8 +76,9 @@ namespace Plugininterface
 	        			Plugproperties.plugininstance= Activator.CreateInstance(type);
 	        			found=true;
 	        			// The add-on gets an empty Pluginproperties and must return a
-	        			// Pluginproperties. If it returns another type, properties becomes null, the next
-	        			// line throws, and the method returns false even though found was already set.
+	        			// Pluginproperties. If it returns another type, properties becomes null, the
+	        			// next line throws, and the method returns false even though found was already
+	        			// set.
 	        			var result=Plugproperties.plugintype.InvokeMember("Getproperties_event",System.Reflection.BindingFlags.InvokeMethod, null, Plugproperties.plugininstance, new object[]{properties});
 	        			properties=result as Pluginproperties;
 	        			Plugproperties.pluginname=properties.pluginname;
